@@ -1,0 +1,45 @@
+Module PC_Consts
+   Public Const HM_PROJECT_NAME As String = "WeldaRio Contact USB Reader"
+
+   ''' <summary>
+   ''' Only the vendor ID and the product ID have their MATCH_ flag set to True; the other four
+   ''' identity flags are False.
+   ''' </summary>
+   Public Const MY_VID As Integer = &H4D8
+   Public Const MATCH_MY_VID As Boolean = True
+
+   Public Const MY_PID As Integer = &HFECC
+   Public Const MATCH_MY_PID As Boolean = True
+
+   Public Const MY_MFR As String = "WeldaRio, Inc."
+   Public Const MATCH_MY_MFR As Boolean = False
+
+   Public Const MY_PROD As String = "WeldaRio Contact USB Reader"
+   Public Const MATCH_MY_PROD As Boolean = False
+
+   Public Const MY_VER As Integer = 1
+   Public Const MATCH_MY_VER As Boolean = False
+
+   Public Const MY_SER As String = ""
+   Public Const MATCH_MY_SER As Boolean = False
+
+   ''' <summary>
+   ''' Label limits differ by reader kind: 16 for contact and 255 for wireless.
+   ''' </summary>
+   Public Const MaxLabelsConstContact As Integer = 16
+   Public Const MaxLabelsConstWireless As Integer = 255
+   Public Const BlockSizeConst As Integer = 62
+
+   Public Const MaxDataBlockConst As Integer = 128
+   ''' <summary>
+   ''' Derived from the block size: 62 + 38 = 100, so changing BlockSizeConst moves this header size
+   ''' too. The version-two header is a fixed 128 instead.
+   ''' </summary>
+   Public Const VersionOneHeaderSizeConst As Integer = BlockSizeConst + 38
+   Public Const VersionTwoHeaderSizeConst As Integer = 128
+
+   ''' <summary>
+   ''' Integer division: 128 \ 2 = 64. An odd MaxDataBlockConst would drop the remainder.
+   ''' </summary>
+   Public Const RawBlockSizeConst As Integer = MaxDataBlockConst \ 2
+End Module

@@ -121,6 +121,7 @@ Public Class DraleRio
             End Try
             ' Tell the trace listener where the logfile folder is so it doesn't go to the
             ' default folder of the my documents folder
+            My.Application.Log.DefaultFileLogWriter.Location = Logging.LogFileLocation.Custom
             My.Application.Log.DefaultFileLogWriter.CustomLocation = gSaveFolder
             ' Add the DateTime to TraceOutput
             My.Application.Log.DefaultFileLogWriter.TraceOutputOptions = TraceOptions.DateTime
@@ -177,10 +178,10 @@ Public Class DraleRio
         Handles Me.Shown
         Try
             JustStarting = True
-            ' The control's saved state is taken from the MainForm resource set; OcxState is set
+            ' The control's saved state is taken from the DraleRio resource set; OcxState is set
             ' between BeginInit and EndInit, before the control is added to the form and started.
             Dim resources As System.ComponentModel.ComponentResourceManager = _
-                New System.ComponentModel.ComponentResourceManager(GetType(MainForm))
+                New System.ComponentModel.ComponentResourceManager(GetType(DraleRio))
             Me.HIDagent = New AxHIDagentXControl1.AxHIDagentX
             CType(Me.HIDagent, System.ComponentModel.ISupportInitialize).BeginInit()
             Me.HIDagent.OcxState = CType(resources.GetObject("HIDagent.OcxState"), System.Windows.Forms.AxHost.State)
@@ -296,6 +297,8 @@ Public Class DraleRio
             If FolderBrowserDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
                 txtSaveFolder.Text = FolderBrowserDialog1.SelectedPath
                 My.Application.Log.DefaultFileLogWriter.CustomLocation = txtSaveFolder.Text
+                ' Closing the open log file makes the next entry start the file in the new folder.
+                My.Application.Log.DefaultFileLogWriter.Close()
             End If
         Catch ex As Exception
             msgException(ex)
@@ -1800,7 +1803,7 @@ Public Class DraleRio
                                 ' decides whether the daylight or standard zone name is written,
                                 ' and the 0 or 1 flag.
                                 If info.IsFull AndAlso stats.SoftData.Items.Count > 0 Then
-                                    enddate = DirectCast(stats.SoftData.Items(stats.SoftData.Items.Count - 1), StatsClass.SoftDataItem).StartTime()
+                                    enddate = DirectCast(stats.SoftData.Items(stats.SoftData.Items.Count - 1), StatsClass.SoftDataItem).StartTime
                                 Else
                                     enddate = RecvInfo.RecvDateTime
                                 End If

@@ -361,6 +361,18 @@ Friend NotInheritable Class Settings
         End Set
     End Property
 
+    <Global.System.Configuration.UserScopedSettingAttribute(), _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+     Global.System.Configuration.DefaultSettingValueAttribute("http://127.0.0.1:8731/")> _
+    Public Property sUploadAddress() As String
+        Get
+            Return CType(Me("sUploadAddress"), String)
+        End Get
+        Set(ByVal value As String)
+            Me("sUploadAddress") = value
+        End Set
+    End Property
+
     <Global.System.Configuration.ApplicationScopedSettingAttribute(), _
      Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
      Global.System.Configuration.DefaultSettingValueAttribute("False")> _

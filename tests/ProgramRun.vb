@@ -14,6 +14,8 @@ Friend Class ProgramRun
     Public ReadOnly Boxes As New List(Of String)
     Public Answer As DialogResult = DialogResult.OK
     Public Form As DraleRio
+    Public ReadOnly Uploads As String = Path.Combine(Scratch, "uploads")
+    Private mServer As Process
     Private WithEvents mBoxTimer As New Timer With {.Interval = 50}
 
     Public Sub New()
@@ -25,6 +27,9 @@ Friend Class ProgramRun
         Settings.Default.Save()
         Environment.SetEnvironmentVariable("PRIRATEC_OPENED", OpenedLog)
         SharedObjects.Globals.ErrorLog.Clear()
+        ' My.Application belongs to the thread; each run logs into its own folder.
+        SharedObjects.My.MyProject.Application.Log.DefaultFileLogWriter.Location = Logging.LogFileLocation.Custom
+        SharedObjects.My.MyProject.Application.Log.DefaultFileLogWriter.CustomLocation = Scratch
     End Sub
 
     Public ReadOnly Property OpenedLog As String
@@ -51,6 +56,21 @@ Friend Class ProgramRun
             Return Path.Combine(Path.GetDirectoryName(GetType(ProgramRun).Assembly.Location), "labels")
         End Get
     End Property
+
+    ''' <summary>
+    ''' Runs the online database stand-in on a free port and points the upload address at it.
+    ''' </summary>
+    Public Sub StartServer()
+        Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        probe.Start()
+        Dim port As Integer = CType(probe.LocalEndpoint, Net.IPEndPoint).Port
+        probe.Stop()
+        Dim exe As String = Path.Combine(Path.GetDirectoryName(GetType(ProgramRun).Assembly.Location), "OnlineDatabaseServer.exe")
+        mServer = Process.Start(New ProcessStartInfo("mono", String.Format("""{0}"" {1} ""{2}""", exe, port, Uploads)) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        mServer.StandardOutput.ReadLine()
+        Settings.Default.sUploadAddress = "http://127.0.0.1:" & port & "/"
+        Settings.Default.Save()
+    End Sub
 
     ''' <summary>
     ''' Shows the default instance of the window and waits until it has opened the readers.
@@ -152,6 +172,9 @@ Friend Class ProgramRun
     Public Sub Dispose() Implements IDisposable.Dispose
         Close()
         mBoxTimer.Stop()
+        SharedObjects.My.MyProject.Application.Log.DefaultFileLogWriter.Close()
+        PriraTec.My.MyProject.Application.Log.DefaultFileLogWriter.Close()
+        If mServer IsNot Nothing Then mServer.Kill()
         Environment.SetEnvironmentVariable("PRIRATEC_READERS", Nothing)
         Try
             Directory.Delete(Scratch, True)

@@ -454,6 +454,7 @@ Public Class DraleRio
             If athid.BindVars(Me.HIDagent) >= 0 Then
                 If isNewReader Then
                     HIDReader.Add(athid)
+                    TooManyReadersAttached()
                 End If
             End If
             ' Once every variable is bound the reader is usable, so the form restamps the receipt
@@ -1531,14 +1532,15 @@ Public Class DraleRio
 
     ' enable or disable the Receive / Unreceive buttons.
     Public Sub DisplayButtons()
-        ' Three cases: nothing received (Receive on, Finish off), some received with more left
-        ' (both on), or everything received (Finish only, with the receipt fields locked because
-        ' no label is left to stamp).
+        ' Three cases: nothing received (Receive on, Finish only while Clear Reader is checked, to
+        ' clear the reader without processing), some received with more left (both on), or
+        ' everything received (Finish only, with the receipt fields locked because no label is
+        ' left to stamp).
         btnCancel.Enabled = False
         If lstReceived.Items.Count = 0 Then
             ' No label is selected for processing.  Allow them to select and process more labels.
             btnReceive.Enabled = True
-            btnFinish.Enabled = False
+            btnFinish.Enabled = chkClearReader.Checked
             chkClearReader.Enabled = True
             txtRecvDate.Enabled = True
             txtRecvTime.Enabled = True

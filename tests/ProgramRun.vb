@@ -13,6 +13,10 @@ Friend Class ProgramRun
     Public ReadOnly Readers As New List(Of String)
     Public ReadOnly Boxes As New List(Of String)
     Public Answer As DialogResult = DialogResult.OK
+    ''' <summary>
+    ''' Clicks Cancel as soon as a Finish run offers it.
+    ''' </summary>
+    Public CancelDuringRun As Boolean
     Public Form As DraleRio
     Public ReadOnly Uploads As String = Path.Combine(Scratch, "uploads")
     Private mServer As Process
@@ -71,6 +75,19 @@ Friend Class ProgramRun
         Settings.Default.sUploadAddress = "http://127.0.0.1:" & port & "/"
         Settings.Default.Save()
     End Sub
+
+    ''' <summary>
+    ''' THIDReader bound to the reader stand-in, as DraleRio binds it when the interface opens.
+    ''' </summary>
+    Public Function BindReader(ByRef agent As AxHIDagentXControl1.AxHIDagentX) As THIDReader
+        Environment.SetEnvironmentVariable("PRIRATEC_READERS", String.Join(Path.PathSeparator, Readers))
+        agent = New AxHIDagentXControl1.AxHIDagentX
+        agent.Startup()
+        agent.OpenAllMatchingIntfs()
+        Dim reader As New THIDReader
+        Assert.Equal(0, reader.BindVars(agent))
+        Return reader
+    End Function
 
     ''' <summary>
     ''' Shows the default instance of the window and waits until it has opened the readers.
@@ -157,9 +174,10 @@ Friend Class ProgramRun
     End Function
 
     ''' <summary>
-    ''' Answers every modal box the window shows, keeping its text.
+    ''' Answers every modal box the window shows, keeping its text, and cancels a run when asked.
     ''' </summary>
     Private Sub mBoxTimer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles mBoxTimer.Tick
+        If CancelDuringRun AndAlso Form IsNot Nothing AndAlso Form.btnCancel.Enabled Then Form.btnCancel.PerformClick()
         For Each box As Form In Application.OpenForms.Cast(Of Form).ToArray()
             If box IsNot Form AndAlso box.Modal AndAlso box.Visible Then
                 Dim text As Reflection.FieldInfo = box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)

@@ -91,25 +91,12 @@ Public Class ReaderTests
         End Using
     End Sub
 
-    ''' <summary>
-    ''' THIDReader bound to the reader stand-in, as DraleRio binds it when the interface opens.
-    ''' </summary>
-    Private Shared Function BoundReader(ByVal run As ProgramRun, ByRef agent As AxHIDagentXControl1.AxHIDagentX) As THIDReader
-        Environment.SetEnvironmentVariable("PRIRATEC_READERS", String.Join(Path.PathSeparator, run.Readers))
-        agent = New AxHIDagentXControl1.AxHIDagentX
-        agent.Startup()
-        agent.OpenAllMatchingIntfs()
-        Dim reader As New THIDReader
-        Assert.Equal(0, reader.BindVars(agent))
-        Return reader
-    End Function
-
     <Fact>
     Public Sub DeviceStatusDescribesAUsedSlotAndClearsAnUnusedOne()
         Using run As New ProgramRun
             run.AddReader("0.chk", "1.raw")
             Dim agent As AxHIDagentXControl1.AxHIDagentX = Nothing
-            Dim reader As THIDReader = BoundReader(run, agent)
+            Dim reader As THIDReader = run.BindReader(agent)
             Dim label As Byte, inUse As Boolean, serial As String = "old", bytes As Short, blocks As Byte, checksums As Boolean
 
             Assert.True(reader.SendStatusRequest(True, 1, False, False))
@@ -135,7 +122,7 @@ Public Class ReaderTests
             Assert.False(unbound.SendDataRequest(0, 0))
 
             Dim agent As AxHIDagentXControl1.AxHIDagentX = Nothing
-            Dim reader As THIDReader = BoundReader(run, agent)
+            Dim reader As THIDReader = run.BindReader(agent)
             Assert.Equal(0, reader.UnboundVarCount)
             Dim handle As Integer = agent.CurrentIntf_Handle()
             Assert.True(reader.HasHandle(handle))

@@ -17,6 +17,10 @@ Friend Class ProgramRun
     ''' Clicks Cancel as soon as a Finish run offers it.
     ''' </summary>
     Public CancelDuringRun As Boolean
+    ''' <summary>
+    ''' Runs before a box is answered, as the user's choice in it.
+    ''' </summary>
+    Public BeforeAnswer As Action
     Public Form As DraleRio
     Public ReadOnly Uploads As String = Path.Combine(Scratch, "uploads")
     Private mServer As Process
@@ -182,6 +186,7 @@ Friend Class ProgramRun
             If box IsNot Form AndAlso box.Modal AndAlso box.Visible Then
                 Dim text As Reflection.FieldInfo = box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
                 Boxes.Add(If(text Is Nothing, box.Text, CStr(text.GetValue(box))))
+                If BeforeAnswer IsNot Nothing Then BeforeAnswer()
                 box.DialogResult = Answer
             End If
         Next

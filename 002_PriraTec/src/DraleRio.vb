@@ -214,8 +214,8 @@ Public Class DraleRio
     End Sub
 
     ''' <summary>
-    ''' Saves the save folder, receipt time zone and zoom option, plus the database handler's own
-    ''' settings. The time zone is stored by StandardName, which is the key SetDefaultTimeZone
+    ''' Saves the save folder, receipt time zone, zoom option and scale, plus the database handler's
+    ''' own settings. The time zone is stored by StandardName, which is the key SetDefaultTimeZone
     ''' matches on at the next start.
     ''' </summary>
     Private Sub DraleRio_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) _
@@ -226,6 +226,7 @@ Public Class DraleRio
                 My.Settings.sRecvTimeZone = CType(cmbRecvTimeZone.SelectedItem, TimeZoneInfo).StandardName
             End If
             My.Settings.sZoomTool = chkZoomTool.Checked
+            My.Settings.sTemperatureScale = cmbTemperatureScale.Text
             My.Settings.Save()
             If m_OnlineDatabaseHandler Is Nothing = False Then
                 m_OnlineDatabaseHandler.SaveUserSettings()
@@ -344,11 +345,12 @@ Public Class DraleRio
     Private Sub btnHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) _
         Handles DownloadTabHelpButton.Click
         Try
-            ' The help PDF is expected beside the executable; the option string is passed to
-            ' Process.Start as arguments for the program that opens it.
+            ' The help PDF is expected beside the executable. Mono does not hand a document to the
+            ' desktop's opener itself, so the opener is started with the document and the option
+            ' string as its arguments.
             Dim fName As String = System.IO.Path.Combine(Application.StartupPath, "WeldaRio_Help.pdf")
             Dim options As String = "view=fitH toolbar=0 statusbar=0"
-            Process.Start(fName, options)
+            Process.Start("xdg-open", """" & fName & """ " & options)
         Catch ex As Exception
             msgException(ex)
         End Try

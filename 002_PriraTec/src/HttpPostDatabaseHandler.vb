@@ -53,12 +53,13 @@ Public Class HttpPostDatabaseHandler
     End Sub
 
     ''' <summary>
-    ''' Posts the XML to the upload address; a failed post throws, with the reason in its message.
+    ''' Posts the XML, in the UTF-16 its declaration names, to the upload address; a failed post
+    ''' throws, with the reason in its message.
     ''' </summary>
     Public Sub UploadData(ByVal xml As String) Implements IOnlineDatabaseHandler.UploadData
         Using client As New System.Net.WebClient
-            client.Headers(System.Net.HttpRequestHeader.ContentType) = "text/xml; charset=utf-8"
-            client.Encoding = System.Text.Encoding.UTF8
+            client.Headers(System.Net.HttpRequestHeader.ContentType) = "text/xml; charset=utf-16"
+            client.Encoding = System.Text.Encoding.Unicode
             client.UploadString(m_txtUploadAddress.Text, xml)
         End Using
     End Sub

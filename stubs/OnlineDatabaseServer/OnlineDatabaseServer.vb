@@ -1,7 +1,8 @@
 ''' <summary>
 ''' STAND-IN for the online database server that receives each label's XML; the real server cannot
 ''' be had here. Usage: OnlineDatabaseServer.exe PORT FOLDER. It listens on 127.0.0.1 at PORT,
-''' stores the body of every POST as the next upload-NNNN.xml in FOLDER and answers success.
+''' stores the body of every POST, as posted, as the next upload-NNNN.xml in FOLDER and answers
+''' success.
 ''' </summary>
 Module OnlineDatabaseServer
 
@@ -16,8 +17,8 @@ Module OnlineDatabaseServer
             Dim context As HttpListenerContext = listener.GetContext()
             If context.Request.HttpMethod = "POST" Then
                 Dim fileName As String = Path.Combine(folder, String.Format("upload-{0:0000}.xml", Directory.GetFiles(folder, "upload-*.xml").Length + 1))
-                Using reader As New StreamReader(context.Request.InputStream, context.Request.ContentEncoding)
-                    File.WriteAllText(fileName, reader.ReadToEnd())
+                Using body As FileStream = File.Create(fileName)
+                    context.Request.InputStream.CopyTo(body)
                 End Using
                 Console.WriteLine("Stored " & fileName)
             Else

@@ -15,13 +15,17 @@ Public Class StartTests
 
     <Fact>
     Public Sub RaiseErrorRaisesTheNumberWithTheTextOfErrorResource()
+        Dim raised As Exception = Nothing
+        Dim number As Integer
         Try
             modErrorHandling.RaiseError(modErrorHandling.MyUnhandledError, "THIDReader:Test")
-            Assert.True(False, "RaiseError returned")
         Catch ex As Exception
-            Assert.Equal(vbObjectError + 9999, Err.Number)
-            Assert.Equal("An unexpected error occurred in the reader interface.", ex.Message)
+            raised = ex
+            number = Err.Number
         End Try
+        Assert.NotNull(raised)
+        Assert.Equal(vbObjectError + 9999, number)
+        Assert.Equal("An unexpected error occurred in the reader interface.", raised.Message)
     End Sub
 
 End Class

@@ -52,6 +52,7 @@ Public Class FinishTests
             Assert.Contains("Axis 2,1: Temperature (°C)", chart)
             Assert.Contains("Series 2 ""Lower Limit (Cumulative)"": time ='A10001 Parsed Data'!R2C1:R533C1, values ='A10001 Parsed Data'!R2C3:R533C3", chart)
             Assert.Contains("Series 3 ""Upper Limit (Consecutive)"": time ='A10001 Parsed Data'!R2C1:R533C1, values ='A10001 Parsed Data'!R2C4:R533C4", chart)
+            ProgramRun.WaitFor(Function() run.Opened().Length > 0)
             Assert.Equal({"explorer " & run.SaveFolder & "\" & Path.GetFileName(runFolder)}, run.Opened())
             Assert.Empty(Directory.GetFiles(reader))
         End Using

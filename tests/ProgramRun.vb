@@ -119,6 +119,16 @@ Friend Class ProgramRun
         Form = Nothing
     End Sub
 
+    ''' <summary>
+    ''' Pumps the window's messages until the condition holds, for 10 seconds at most.
+    ''' </summary>
+    Public Shared Sub WaitFor(ByVal condition As Func(Of Boolean))
+        Dim until As Date = Date.Now.AddSeconds(10)
+        While Not condition() And Date.Now < until
+            Pump(50)
+        End While
+    End Sub
+
     Public Shared Sub Pump(ByVal milliseconds As Integer)
         Dim until As Date = Date.Now.AddMilliseconds(milliseconds)
         Do

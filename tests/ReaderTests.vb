@@ -33,13 +33,13 @@ Public Class ReaderTests
             Assert.Equal({"A10001"}, run.ReceivedList())
 
             Directory.Move(reader, reader & ".away")
-            ProgramRun.Pump(1500)
+            ProgramRun.WaitFor(Function() run.ReadList().Length = 0)
             Assert.Equal("Reader not found. Please connect the reader.", run.Form.lblStatus.Text)
             Assert.Empty(run.ReadList())
             Assert.Empty(run.ReceivedList())
 
             Directory.Move(reader & ".away", reader)
-            ProgramRun.Pump(1500)
+            ProgramRun.WaitFor(Function() run.ReadList().Length = 2)
             Assert.Equal("Reader ready: 2 labels", run.Form.lblStatus.Text)
             Assert.Equal({"A10001", "B20002"}, run.ReadList())
             Assert.Empty(run.Boxes)

@@ -66,7 +66,7 @@ Public Class SettingsTests
             run.Click(run.Form.btnOpenLogFolder)
             run.Click(run.Form.DownloadTabHelpButton)
             run.Click(run.Form.SetttingsTabHelpButton)
-            ProgramRun.Pump(1000)
+            ProgramRun.WaitFor(Function() run.Opened().Length = 4)
             Dim help As String = "xdg-open " & Path.Combine(Application.StartupPath, "WeldaRio_Help.pdf") & " view=fitH toolbar=0 statusbar=0"
             Assert.Equal({"explorer " & run.SaveFolder, "notepad " & Log.FullLogFileName, help, help}, run.Opened().OrderBy(Function(l) l.Substring(0, 2)).ToArray())
             Assert.Equal(run.SaveFolder, Path.GetDirectoryName(Log.FullLogFileName))

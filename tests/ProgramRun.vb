@@ -35,9 +35,9 @@ Friend Class ProgramRun
         Settings.Default.Save()
         Environment.SetEnvironmentVariable("PRIRATEC_OPENED", OpenedLog)
         SharedObjects.Globals.ErrorLog.Clear()
-        ' My.Application belongs to the thread; each run logs into its own folder.
-        SharedObjects.My.MyProject.Application.Log.DefaultFileLogWriter.Location = Logging.LogFileLocation.Custom
-        SharedObjects.My.MyProject.Application.Log.DefaultFileLogWriter.CustomLocation = Scratch
+        ' Runs that call the library without the window log to the temp folder, away from the
+        ' library log's own file listener; the window points the log at the save folder.
+        PriraTec.My.MyProject.Application.Log.DefaultFileLogWriter.Location = Logging.LogFileLocation.TempDirectory
     End Sub
 
     Public ReadOnly Property OpenedLog As String
@@ -205,8 +205,10 @@ Friend Class ProgramRun
     Public Sub Dispose() Implements IDisposable.Dispose
         Close()
         mBoxTimer.Stop()
-        SharedObjects.My.MyProject.Application.Log.DefaultFileLogWriter.Close()
-        PriraTec.My.MyProject.Application.Log.DefaultFileLogWriter.Close()
+        ' Each run has a library log of its own, whose own file listener writes to the default place.
+        For Each listener As TraceListener In SharedObjects.My.MyProject.Application.Log.TraceSource.Listeners
+            listener.Close()
+        Next
         If mServer IsNot Nothing Then mServer.Kill()
         Environment.SetEnvironmentVariable("PRIRATEC_READERS", Nothing)
         Try

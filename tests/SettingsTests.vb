@@ -30,6 +30,29 @@ Public Class SettingsTests
     End Sub
 
     <Fact>
+    Public Sub AnUploadAndALabelThatFailsToParseAreInTheSaveFoldersLogOnceTheWindowCloses()
+        Using run As New ProgramRun
+            Dim reader As String = run.AddReader("0.chk")
+            ' The whole memory of label B20002, its unused bytes &HFF: its header cannot be parsed.
+            Dim memory As Byte() = File.ReadAllBytes(Path.Combine(ProgramRun.SampleLabels, "1.raw"))
+            File.WriteAllBytes(Path.Combine(reader, "1.raw"), memory.Concat(Enumerable.Repeat(CByte(&HFF), 4096 - memory.Length)).ToArray())
+            run.StartServer()
+            run.Start()
+            run.Form.txtRecvDestination.Text = "Dock 4"
+            run.Click(run.Form.btnReceive)
+            run.Click(run.Form.btnFinish)
+            Assert.Contains(run.Boxes, Function(b) b.StartsWith("Label B20002 could not be processed."))
+            Dim logFile As String = Log.FullLogFileName
+            run.Close()
+
+            Dim text As String = File.ReadAllText(logFile)
+            Assert.Contains("Sent 'A10001' to database", text)
+            Assert.Contains("Label B20002 could not be processed.", text)
+            Assert.Contains("at SharedObjects.TagHeader.", text)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ASaveFolderThatCannotBeCreatedFallsBackToWeldaRioDataAtTheNextStart()
         Using run As New ProgramRun
             Dim fallback As String = My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\WeldaRio Data"

@@ -119,6 +119,14 @@ Public Class DraleRio
                 Me.Close()
                 Exit Sub
             End Try
+            ' For Mono: its Log adds a file listener of its own beside the shared one in app.config,
+            ' and both would open the same file; drop it so the shared one, which the library's Log
+            ' holds too, writes alone.
+            For Each listener As TraceListener In My.Application.Log.TraceSource.Listeners.Cast(Of TraceListener).ToArray()
+                If TypeOf listener Is Logging.FileLogTraceListener AndAlso listener IsNot My.Application.Log.DefaultFileLogWriter Then
+                    My.Application.Log.TraceSource.Listeners.Remove(listener)
+                End If
+            Next
             ' Tell the trace listener where the logfile folder is so it doesn't go to the
             ' default folder of the my documents folder
             My.Application.Log.DefaultFileLogWriter.Location = Logging.LogFileLocation.Custom
@@ -250,6 +258,9 @@ Public Class DraleRio
         Catch ex As Exception
             msgException(ex)
         End Try
+        ' For Mono: it never closes the log when the process ends, so close it here, the last thing
+        ' the window does, to write out what is pending.
+        My.Application.Log.DefaultFileLogWriter.Close()
     End Sub
 
 

@@ -61,7 +61,7 @@ Public Class FinishTests
     <Fact>
     Public Sub ScalePqiAndZoomToolShowInTheReport()
         Using run As New ProgramRun
-            run.AddReader("0.chk")
+            run.AddReader("0.chk", "1.raw")
             run.StartServer()
             run.Start()
             run.Form.cmbTemperatureScale.SelectedItem = "Fahrenheit"
@@ -78,13 +78,17 @@ Public Class FinishTests
             Assert.Contains("G1 = PQI Remaining", parsed)
             Assert.DoesNotContain("Hidden columns: G", parsed)
             Dim chart As String() = Sheet(report, "A10001")
-            Assert.Contains(chart, Function(l) l.StartsWith("Chart title: Label ID: A10001 / PQI remaining = 9"))
+            Assert.Contains(chart, Function(l) l.StartsWith("Chart title: Label ID: A10001 / PQI remaining = 47.76%"))
             Assert.Contains("Axis 2,1: Temperature (°F)", chart)
             Assert.Contains("Axis 2,2:  from 0 to 1", chart)
             Assert.Contains(chart, Function(l) l.StartsWith("Group box ""WeldaRio Zoom Tool (1.0.0p)"))
             Assert.Contains("Drop-down """" linked to B2, listing 'A10001 Parsed Data'!$A2:$A$533 in 20 lines", chart)
             Assert.Contains("Series 1 ""='A10001'!LabelID"": time ='A10001'!DynamicRange0, values ='A10001'!DynamicRange1", chart)
             Assert.Contains("Series 4 ""PQI Remaining"": time ='A10001'!DynamicRange0, values ='A10001'!DynamicRange6", chart)
+            ' B20002 has no lower limit: its upper limit in column D is the chart's second series.
+            chart = Sheet(run.Reports()("B20002.xls"), "B20002")
+            Assert.Contains(chart, Function(l) l.StartsWith("Name DynamicRange3 refers to =OFFSET('B20002 Parsed Data'!$A$1:$A$272, 'B20002'!$B$2, 3,"))
+            Assert.Contains("Series 2 ""Upper Limit (Cumulative)"": time ='B20002'!DynamicRange0, values ='B20002'!DynamicRange3", chart)
             Assert.Empty(run.Boxes)
         End Using
     End Sub
@@ -139,6 +143,29 @@ Public Class FinishTests
             Assert.Equal({"B20002"}, run.ReadList())
             Assert.Equal(2, Directory.GetFiles(reader).Length)
             Assert.True(run.Form.btnFinish.Enabled)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AnErasedDateStampIsReportedAsPossibleCorruptionAndTheLabelIsStillProcessed()
+        Using run As New ProgramRun
+            Dim file As String = Path.Combine(run.AddReader("0.chk"), "0.chk")
+            Dim memory() As Byte = IO.File.ReadAllBytes(file)
+            For i As Integer = 2 To 7
+                memory(i) = &HFF
+            Next
+            memory(63) = CByte(memory.Take(62).Sum(Function(b) CInt(b)) And 255)
+            IO.File.WriteAllBytes(file, memory)
+            run.StartServer()
+            run.Start()
+            run.Form.txtRecvDestination.Text = "Dock 4"
+            run.Click(run.Form.btnReceive)
+            run.Click(run.Form.btnFinish)
+
+            Assert.Single(run.Boxes)
+            Assert.Contains("The date stamp of the label is not valid.", run.Boxes(0))
+            Assert.Contains("A2 = =A3 - 34722 / 10000000", Sheet(run.Reports()("A10001-Data.xls"), "A10001 Parsed Data"))
+            Assert.Single(Directory.GetFiles(run.Uploads))
         End Using
     End Sub
 

@@ -33,7 +33,8 @@ Public Class SettingsTests
     Public Sub AnUploadAndALabelThatFailsToParseAreInTheSaveFoldersLogOnceTheWindowCloses()
         Using run As New ProgramRun
             Dim reader As String = run.AddReader("0.chk")
-            ' The whole memory of label B20002, its unused bytes &HFF: its header cannot be parsed.
+            ' The whole memory of label B20002, its unused bytes &HFF: read as a label whose reader
+            ' checksum is invalid, its header is not valid.
             Dim memory As Byte() = File.ReadAllBytes(Path.Combine(ProgramRun.SampleLabels, "1.raw"))
             File.WriteAllBytes(Path.Combine(reader, "1.raw"), memory.Concat(Enumerable.Repeat(CByte(&HFF), 4096 - memory.Length)).ToArray())
             run.StartServer()
@@ -41,14 +42,14 @@ Public Class SettingsTests
             run.Form.txtRecvDestination.Text = "Dock 4"
             run.Click(run.Form.btnReceive)
             run.Click(run.Form.btnFinish)
-            Assert.Contains(run.Boxes, Function(b) b.StartsWith("Label B20002 could not be processed."))
+            Assert.Contains(run.Boxes, Function(b) b.StartsWith("The data header was not valid for label B20002"))
             Dim logFile As String = Log.FullLogFileName
             run.Close()
 
             Dim text As String = File.ReadAllText(logFile)
             Assert.Contains("Sent 'A10001' to database", text)
-            Assert.Contains("Label B20002 could not be processed.", text)
-            Assert.Contains("at SharedObjects.TagHeader.", text)
+            Assert.Contains("Error to user: The data header was not valid for label B20002", text)
+            Assert.Contains("Error to log: TagHeader::VerifyHeader - Unknown Label Major Version Number - 0.0", text)
         End Using
     End Sub
 

@@ -155,7 +155,7 @@ Public Class ReaderData
                 blockSize = PC_Consts.BlockSizeConst
             End If
 
-            ReDim buffer(mNumBlocks * blockSize)
+            ReDim buffer(mNumBlocks * blockSize - 1)
 
             bufferIndex = 0
 
@@ -178,13 +178,12 @@ Public Class ReaderData
 
         Public Function GetNumberOfDataPointBytes() As Integer
             Dim checksumBytes As Integer
-            ' With checksums, two bytes per 64-byte block are removed. CInt of a floating divide
-            ' rounds half to even: 320 bytes gives 5 blocks and 310 bytes, while 96 bytes gives 2
-            ' blocks (1.5 rounds to 2) and 92 bytes.
+            ' With checksums, two bytes per whole 64-byte block are removed: 320 bytes gives 5
+            ' blocks and 310 bytes, while 96 bytes gives 1 block and 94 bytes.
             Dim NumOfBytes As Integer = mHeader.GetNextAddress - mHeader.GetHeaderSize
 
             If (mChecksumEnabled) Then
-                checksumBytes = CInt(NumOfBytes / PC_Consts.RawBlockSizeConst)
+                checksumBytes = NumOfBytes \ PC_Consts.RawBlockSizeConst
                 If (checksumBytes > 0) Then
                     NumOfBytes = NumOfBytes - (checksumBytes * 2)
                 End If
@@ -204,18 +203,18 @@ Public Class ReaderData
                 End If
                 Dim NumOfDataBytes As Integer = nextAddress - mHeader.GetHeaderSize
                 NumOfBytes = NumOfDataBytes
-                ' This uses integer division, unlike GetNumberOfDataPointBytes. For example,
+                ' This uses integer division, like GetNumberOfDataPointBytes. For example,
                 ' header 128 and next address 446 give 448, then 320 bytes, 5 blocks, 310 bytes
                 ' and 155 two-byte points.
                 blockCount = NumOfBytes \ PC_Consts.RawBlockSizeConst
                 If (blockCount > 0) Then
                     NumOfBytes = NumOfBytes - (blockCount * 2)
                 End If
-                Return CInt(NumOfBytes / 2)
+                Return NumOfBytes \ 2
             Else
                 NumOfBytes = mHeader.GetNextAddress - mHeader.GetHeaderSize
-                ' Each point is two bytes. CInt rounds half to even, so 129 bytes gives 64 points.
-                Return CInt(NumOfBytes / 2)
+                ' Each point is two bytes, and a trailing odd byte is no point: 131 bytes gives 65.
+                Return NumOfBytes \ 2
             End If
         End Function
 

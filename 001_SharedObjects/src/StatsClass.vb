@@ -249,8 +249,8 @@ Public Class StatsClass
             mktVal -= 273.15 'convert to Celsius
             AvgTemperature = sumOfTempsoverLimit / NumTemps
             ' Sample standard deviation from the running sum and sum of squares: (sum of squares -
-            ' sum²/n) / (n - 1).
-            StdDev = Math.Sqrt((StdDevOverLimit - (sumOfTempsoverLimit * sumOfTempsoverLimit) / NumTemps) / (NumTemps - 1))
+            ' sum²/n) / (n - 1), and no spread for a single reading.
+            StdDev = If(NumTemps > 1, Math.Sqrt((StdDevOverLimit - (sumOfTempsoverLimit * sumOfTempsoverLimit) / NumTemps) / (NumTemps - 1)), 0)
         End If
     End Sub
 

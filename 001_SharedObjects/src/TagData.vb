@@ -83,7 +83,9 @@ Public Class TagData
             'Check range on byte values
             If count > 0 And count <= mHeader.GetMaxTimeBetweenWrite Then
                 temp = temp / 10
-                CalculateTTI(temp)
+                For interval As Integer = 1 To count
+                    CalculateTTI(temp)
+                Next
                 AddHardDataPoint(count, temp, mCurrentDate, bIncludePQI)
             ElseIf count <> 0 AndAlso count > mHeader.GetMaxTimeBetweenWrite Then
                 msgLog("TagData::ParseData - Invalid Count:" & count & " maxTime:" & mHeader.GetMaxTimeBetweenWrite)
@@ -225,7 +227,7 @@ Public Class TagData
 
         If ttiEnabled() Then
             ' Adds y until the total reaches 1; after that each call holds it at 1 and remaining
-            ' life at 0. This runs once per packed item, whatever its count.
+            ' life at 0. ParseData runs this once per five-minute interval of each packed item.
             If mMaxLifeACC < 1.0F Then
                 mMaxLifeACC += y
                 mLifeRemainingACC -= y

@@ -319,8 +319,7 @@ Public Class TagHeader
 
 
         ' Bytes 0–5 hold year offset, month, day, hour, minute and second. An out-of-range value,
-        ' such as month 0 or 255, makes the DateTime constructor throw, and nothing here catches
-        ' it.
+        ' such as month 0 or 255, leaves the stamp at Nothing, which IsDateStampCorrupt reports.
         mDateStamp = GetDateFromByteArray(0)
 
 
@@ -807,17 +806,17 @@ Public Class TagHeader
 
     ''' <summary>
     ''' The address counts as corrupt when it lies past the EEPROM size or before the header end.
-    ''' With header 100 and size 8192, an address of 50 is corrupt and 8192 is not. Math.Abs on a
-    ''' Short of -32768 throws OverflowException.
+    ''' With header 100 and size 8192, an address of 50 is corrupt and 8192 is not. The values are
+    ''' widened first, so a stored -32768 gives 32768.
     ''' </summary>
     Public Function IsNextAddressCorrupt() As Boolean
         Dim nextAddressBounded As Integer
         Dim sizeOfEEPROMBounded As Integer
         Dim headerBounded As Integer
 
-        nextAddressBounded = Math.Abs(mNextAddressLocation)
-        sizeOfEEPROMBounded = Math.Abs(mSizeOfEEPROM)
-        headerBounded = Math.Abs(mSizeOfHeader)
+        nextAddressBounded = Math.Abs(CInt(mNextAddressLocation))
+        sizeOfEEPROMBounded = Math.Abs(CInt(mSizeOfEEPROM))
+        headerBounded = Math.Abs(CInt(mSizeOfHeader))
 
         If ((nextAddressBounded > sizeOfEEPROMBounded) Or (nextAddressBounded < headerBounded)) Then
             Return True
@@ -832,8 +831,7 @@ Public Class TagHeader
 
     ''' <summary>
     ''' For a corrupt address, returns the EEPROM size and logs only when shouldLog is True. The 1.6
-    ''' adjustment requires both major ≥ 1 and minor ≥ 6: 1.8 with 4096/4096 returns 4094, while 3.2
-    ''' with the same values returns 4096.
+    ''' adjustment applies to firmware 1.6 and later: 1.8 and 3.2 with 4096/4096 both return 4094.
     ''' </summary>
     Public Function GetNextAddress(ByVal shouldLog As Boolean) As Integer
         Dim address As Integer = mNextAddressLocation
@@ -851,7 +849,7 @@ Public Class TagHeader
         End If
 
         ' XLOG Assume that the begining of EEPROM is not corrupted
-        If ((GetLabelFWMajorVersion() >= 1 And GetLabelFWMinorVersion() >= 6) And (address = eepromSize)) Then
+        If ((GetLabelFWMajorVersion() > 1 Or (GetLabelFWMajorVersion() = 1 And GetLabelFWMinorVersion() >= 6)) And (address = eepromSize)) Then
             ' XLOG 15023 - Log Temperatures - label FW 1.6+ data logger stops recording 2 bytes earlier than previous version
             My.Application.Log.WriteEntry("TagHeader::GetNextAddress - full label, subtracting two from nextAddress per label fw 1.6 workaround", TraceEventType.Verbose)
             address = address - 2
@@ -960,7 +958,12 @@ Public Class TagHeader
         ' Read Second
         od.MoveNext()
         Dim iSecond As Integer = CInt(Val(od.Current))
-        Return New System.DateTime(iYear, iMonth, iDay, iHour, iMinute, iSecond, System.DateTimeKind.Utc)
+        Try
+            Return New System.DateTime(iYear, iMonth, iDay, iHour, iMinute, iSecond, System.DateTimeKind.Utc)
+        Catch ex As ArgumentOutOfRangeException
+            ' An erased or out-of-range stamp, as on a label's first use, is left uninitialized.
+            Return Nothing
+        End Try
 
     End Function
 

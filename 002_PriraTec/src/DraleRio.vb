@@ -1262,6 +1262,7 @@ Public Class DraleRio
             End If
         Catch ex As Exception
             msgException(ex)
+            EnableOtherButtons()
         Finally
             DisplayButtons()
             ProgressBar.Value = 0
@@ -1337,11 +1338,12 @@ Public Class DraleRio
                 mExcelData.CloseExcelFileWithoutSaving()
             End Try
         Next itemCurrent
-        ' Runs after the loop, so the reader is erased even if some labels failed above.
+        ' Runs after the loop, so the reader is erased even if some labels failed above, unless
+        ' Cancel is clicked first.
         If chkClearReader.Checked Then
             StatusInfo("Clearing Reader")
             IsCancel() ' do here to process any click on cancel button
-            SendEraseRequest()
+            If Not mCancel Then SendEraseRequest()
         End If
         If IsCancel() Then
         End If

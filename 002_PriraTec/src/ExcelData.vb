@@ -31,7 +31,8 @@ Public Class ExcelData
 	Private mSerialNumber As String
 	''' <summary>
 	''' Series source ranges in R1C1 form. CopyAryData enqueues them in chart series order and
-	''' GraphTag dequeues them, so this queue and mDataSeriesNames must stay in step.
+	''' GraphTag dequeues them, so this queue, mDataSeriesNames and mDataSeriesColumns must stay in
+	''' step.
 	''' </summary>
 	Private mDataSeriesRange As Queue
 	''' <summary>
@@ -42,6 +43,11 @@ Public Class ExcelData
 	''' R1C1 range of the time column, shared as X values by every series.
 	''' </summary>
 	Private mTimeSeriesRange As String
+	''' <summary>
+	''' Parsed data column of each series as its offset from column A, added one for one alongside
+	''' mDataSeriesRange; AddZoomTool binds each series to the dynamic range of its column.
+	''' </summary>
+	Private mDataSeriesColumns As List(Of Integer)
     ''' <summary>
     ''' Set by CopyAryData from the label header and read later by SetupGraphTitle, so CopyAryData
     ''' must run first.
@@ -131,7 +137,7 @@ Public Class ExcelData
             End If
         Catch
             ' Logs both cultures and rethrows; the Finally still restores the application culture.
-            msgLog("Error occurred while starting Excel.  Excel Culture = " & m_ExcelCulture.Name & " Application culture = " & m_AppCulture.Name)
+            msgLog("Error occurred while starting Excel.  Excel Culture = " & m_ExcelCulture?.Name & " Application culture = " & m_AppCulture.Name)
             Throw
         Finally
             Thread.CurrentThread.CurrentCulture = m_AppCulture
@@ -168,8 +174,9 @@ Public Class ExcelData
 	''' <summary>
 	''' Starts a new workbook for one label. The queues are recreated so that series from a previous
 	''' label cannot carry over. The template is loaded from the folder of the executing assembly.
-	''' If Excel rejects the Add with a COMException, a new Excel instance is created and the Add is
-	''' retried once; a second failure propagates.
+	''' If Excel rejects the Add with a COMException, the instance is quit, a new one is created and
+	''' the Add is retried once; a second failure propagates. The application culture is restored
+	''' either way.
 	''' </summary>
 	Public Sub SetupTag(ByRef serialNumber As String, ByRef temperatureScale As String)
 
@@ -178,14 +185,17 @@ Public Class ExcelData
 
 		mDataSeriesRange = New Queue(4)
 		mDataSeriesNames = New Queue(4)
+		mDataSeriesColumns = New List(Of Integer)
 
 		Dim dir As String = Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location)
 
+		Try
 		Thread.CurrentThread.CurrentCulture = m_ExcelCulture
 		Try
             mWorkbook = mExcelApp.Workbooks.Add(dir & "\DraleRio.xlt")
         Catch e As COMException
             msgLog("could not find DraleRio.xlt at " & dir)
+            mExcelApp.Quit()
             mExcelApp = CreateObject("Excel.Application")
             mExcelApp.Visible = False
             mWorkbook = mExcelApp.Workbooks.Add(dir & "\DraleRio.xlt")
@@ -209,7 +219,9 @@ Public Class ExcelData
         shtSummary.Name = String.Format(My.Resources.ExcelSummaryTabName, mSerialNumber)
         shtParsedData.Name = String.Format(My.Resources.ExcelParsedDataTabName, mSerialNumber)
         shtRawData.Name = String.Format(My.Resources.ExcelRawDataTabName, mSerialNumber)
-        Thread.CurrentThread.CurrentCulture = m_AppCulture
+        Finally
+            Thread.CurrentThread.CurrentCulture = m_AppCulture
+        End Try
     End Sub
 
     ''' <summary>
@@ -445,20 +457,24 @@ Public Class ExcelData
             ' counts series in the same order. Names come from the header cells of those columns.
             mDataSeriesRange.Enqueue(String.Format("R2C2:R{0}C2", Stats.SoftData.Items.Count + 1))
             mDataSeriesNames.Enqueue(aryCol(1))
+            mDataSeriesColumns.Add(1)
 
             If alert1.IsDefined Then
                 mDataSeriesRange.Enqueue(String.Format("R2C3:R{0}C3", Stats.SoftData.Items.Count + 1))
                 mDataSeriesNames.Enqueue(aryCol(2))
+                mDataSeriesColumns.Add(2)
             End If
 
             If alert2.IsDefined Then
                 mDataSeriesRange.Enqueue(String.Format("R2C4:R{0}C4", Stats.SoftData.Items.Count + 1))
                 mDataSeriesNames.Enqueue(aryCol(3))
+                mDataSeriesColumns.Add(3)
             End If
 
             If DraleRio.chkPQI.Checked And ttiEnabledOnLabel Then
                 mDataSeriesRange.Enqueue(String.Format("R2C7:R{0}C7", Stats.SoftData.Items.Count + 1))
                 mDataSeriesNames.Enqueue(aryCol(6))
+                mDataSeriesColumns.Add(6)
             End If
 
             ' Timer columns E and F take the font color for their alert's direction, using the
@@ -1048,13 +1064,11 @@ Public Class ExcelData
                 ' which is countRows - 1 because readings start in row 2.
                 .Range("B2").Value = 1
                 .Range("C2").Value = countRows - 1
-                ' Creates one name per column offset, with DynamicRange0 for time column A. Offset
-                ' 4 is replaced with 6 so that the fourth data series reads column G, where the
-                ' PQI values are. Example with 100 readings and both default picks: OFFSET shifts
-                ' A1:A101 down by 1 row and takes 100 - 1 + 1 = 100 rows, which are rows 2 to 101.
-                For ChartDataIndex As Integer = 0 To chEmbeddedChart.SeriesCollection.Count
-
-                    If ChartDataIndex = 4 Then ChartDataIndex = 6
+                ' Creates one name per column offset, DynamicRange0 for time column A and one for
+                ' each series' column, so the PQI values in column G get DynamicRange6. Example
+                ' with 100 readings and both default picks: OFFSET shifts A1:A101 down by 1 row and
+                ' takes 100 - 1 + 1 = 100 rows, which are rows 2 to 101.
+                For Each ChartDataIndex As Integer In {0}.Concat(mDataSeriesColumns)
 
                     'Create dynamic range Formula
                     'the OFFSET function parameters are:  Base Range, # of row shift, # of column shift, +/- count rows, +/- count columns
@@ -1066,15 +1080,13 @@ Public Class ExcelData
             End With
 
             With chEmbeddedChart
-                ' Series n takes its values from DynamicRange n, with 4 replaced by 6 as above,
-                ' and all series share DynamicRange0 for their times.
-                For ChartDataIndex As Integer = 1 To .SeriesCollection.Count
+                ' Each series takes its values from the dynamic range of its own column, and all
+                ' series share DynamicRange0 for their times.
+                For ChartDataIndex As Integer = 1 To mDataSeriesColumns.Count
                     With .SeriesCollection(ChartDataIndex)
 
-                        If ChartDataIndex = 4 Then ChartDataIndex = 6
-
                         .XValues = String.Format("='{0}'!DynamicRange0", shtChart.Name) 'Time dynamic range
-                        .Values = String.Format("='{0}'!DynamicRange" + ChartDataIndex.ToString(), shtChart.Name) 'Data dynamic range
+                        .Values = String.Format("='{0}'!DynamicRange" + mDataSeriesColumns(ChartDataIndex - 1).ToString(), shtChart.Name) 'Data dynamic range
                     End With
                 Next
             End With
@@ -1159,7 +1171,7 @@ Public Class ExcelData
                 Try
                     mWorkbook.SaveAs(FileName)
                 Catch ex As Exception
-                    Dim ShortFileName As String = FileName.TrimStart((mSaveFolder & "\").ToCharArray)
+                    Dim ShortFileName As String = FileName.Substring((mSaveFolder & "\").Length)
                     msgException(SavingException, "SaveAs Failed: SerialNumber length=" & mSerialNumber.Length.ToString & " SerialNumber='" & mSerialNumber & "' file='" & FileName & "' " & SavingException.Message & Environment.NewLine & ShortFileName & Environment.NewLine & My.Resources.IfTheProblemPersists)
 
                 End Try

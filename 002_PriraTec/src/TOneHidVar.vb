@@ -566,13 +566,14 @@ PROC_ERR:
 
     ''' <summary>
     ''' Looks the variable up by usage page, usage and report type, then caches its attributes. When
-    ''' no match is found it returns False and FVarIndex stays negative.
+    ''' no match is found it returns False and both FVarIndex and FRptIndex are negative.
     ''' </summary>
     Public Function Bind(ByRef AHIDagent As AxHIDagentXControl1.AxHIDagentX) As Boolean
         On Error GoTo PROC_ERR
 
         Bind = False
         MyAgent = AHIDagent
+        FRptIndex = -1
 
         FVarIndex = MyAgent.FindAVar(FUsagePage, FUsageID, FRptType, False)
         If FVarIndex >= 0 Then

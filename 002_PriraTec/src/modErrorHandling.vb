@@ -46,7 +46,10 @@ Module modErrorHandling
 
         'To use this section, rename the
         '  associated *.resx file to Form...
+        '  A number with no native string table entry makes it throw; the lookup below still runs.
+        On Error Resume Next
         GetErrorTextFromResource = VB6.LoadResString(ErrorNum)
+        On Error GoTo GetErrorTextFromResource_Err
 
         '-v-v
         '  The public strings are stored in the My.Resources
@@ -59,9 +62,9 @@ GetErrorTextFromResource_End:
         ' being overwritten by the fallback text.
         Exit Function
 
-' Any error from either lookup lands here, so the My.Resources text is returned only when both
-' calls succeed; a key missing from ResourceManager.GetString yields Nothing rather than an error,
-' so that case never reaches this handler.
+' Only an error from the My.Resources lookup lands here; a key missing from
+' ResourceManager.GetString yields Nothing rather than an error, so that case never reaches this
+' handler.
 GetErrorTextFromResource_Err:
         'probably could not open the resource/message file
 

@@ -144,7 +144,6 @@ Public Class ReaderData
             Dim i As Integer
             Dim blockSize As Integer
             Dim bufferIndex As Integer
-            Dim cs(62) As Byte
 
 
             ' With checksums, each block takes 64 bytes: its data plus the id and label checksum

@@ -105,7 +105,7 @@ Public Class StatsClass
             Else
                 SoftData.Add(oHardDataItem.Temperature, oHardDataItem.StartTime, oHardDataItem.PQIPercent)
                 For j = 2 To oHardDataItem.Count
-                    dtNextStartTime = oHardDataItem.StartTime.AddMinutes((j - 1) * 5)
+                    dtNextStartTime = oHardDataItem.StartTime.AddMinutes((j - 1) * TimeCountMinutes)
                     If dtNextStartTime > GetUTC(RecvInfo.RecvDateTime, RecvInfo.RecvTimeZone) Then
                         Exit Sub
                     End If
@@ -172,12 +172,12 @@ Public Class StatsClass
 
         For i = 1 To SoftData.Items.Count - 1
             oSoftDataItem = SoftData.Items(i)
-            TotalMinutes += 5
+            TotalMinutes += TimeCountMinutes
 
             If TotalMinutes > Label.mHeader.GetWaitB4AlertMinutes Then
                 If iSoftCoolDownEnd = -1 Then iSoftCoolDownEnd = i - 1
                 NumTemps += 1
-                TimeTotal += 5
+                TimeTotal += TimeCountMinutes
                 sumOfTempsoverLimit += oSoftDataItem.Temperature
                 StdDevOverLimit += (oSoftDataItem.Temperature * oSoftDataItem.Temperature)
                 ' Sums the exponential term for mean kinetic temperature. The same constant must
@@ -191,7 +191,7 @@ Public Class StatsClass
                     If (oAlertLimit.IsOver And (oSoftDataItem.Temperature > oAlertLimit.Limit)) Or (oAlertLimit.IsUnder And (oSoftDataItem.Temperature < oAlertLimit.Limit)) Then
                         ' Example: a reading of 9.0 against an over limit of 8.0 adds 5
                         ' degree-minutes.
-                        DegreeMinutes(x) += 5 * Math.Abs(oSoftDataItem.Temperature - oAlertLimit.Limit)
+                        DegreeMinutes(x) += TimeCountMinutes * Math.Abs(oSoftDataItem.Temperature - oAlertLimit.Limit)
                         ' A zero MinutesOut means this reading opens a new excursion.
                         If ExcursionStatus(x).MinutesOut = 0 Then
                             ExcursionStatus(x).CurrentExcursion = New Excursion()
@@ -200,8 +200,8 @@ Public Class StatsClass
                                 .AlertLimit = oAlertLimit
                             End With
                         End If
-                        ExcursionStatus(x).MinutesOut += 5
-                        TotalTimeOutsideLimit(x) += 5
+                        ExcursionStatus(x).MinutesOut += TimeCountMinutes
+                        TotalTimeOutsideLimit(x) += TimeCountMinutes
                         ' A cumulative limit compares the total time outside across all
                         ' excursions. Otherwise only the current excursion's minutes count.
                         If (oAlertLimit.IsCumulative And (TotalTimeOutsideLimit(x) >= oAlertLimit.DelayBeforeAlert)) Or

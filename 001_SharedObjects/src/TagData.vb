@@ -92,13 +92,13 @@ Public Class TagData
                 mDataValid = False
             End If
             'Look for end of ram fill
-            If label.mReaderChecksumInvalid AndAlso index Mod 64 = 62 Then
+            If label.mReaderChecksumInvalid AndAlso index Mod PC_Consts.RawBlockSizeConst = PC_Consts.BlockSizeConst Then
                 index += 2
             End If
 
             ' Advances even for points that were not added, so later timestamps stay aligned with
             ' the recorded intervals.
-            mCurrentDate = mCurrentDate.AddMinutes(count * 5)
+            mCurrentDate = mCurrentDate.AddMinutes(count * TimeCountMinutes)
 
         Next
         ' Reads two more slots only to log any data found there. Nothing is added.
@@ -113,7 +113,7 @@ Public Class TagData
 
             index += 2
             'Look for end of ram fill
-            If label.mReaderChecksumInvalid AndAlso index Mod 64 = 62 Then
+            If label.mReaderChecksumInvalid AndAlso index Mod PC_Consts.RawBlockSizeConst = PC_Consts.BlockSizeConst Then
                 index += 2
             End If
 
@@ -151,8 +151,8 @@ Public Class TagData
         mProgramDate = mCurrentDate
 
         'do this first because when we initialize the softdata the date interval requires the activation time.
-        mCurrentDate = mCurrentDate.AddMinutes(mHeader.GetActivationStamp() * 8)
-        mCurrentDate = mCurrentDate.AddSeconds(mHeader.GetSecondsInterval * If(mHeader.GetLabelFWMajorVersion <= 3, 15, 20))
+        mCurrentDate = mCurrentDate.AddMinutes(mHeader.GetActivationStamp() * ActivationStampMinutesIntervallength)
+        mCurrentDate = mCurrentDate.AddSeconds(mHeader.GetSecondsInterval * If(mHeader.GetLabelFWMajorVersion <= 3, ActivationStampSecondsIntervalLength30AndEarlier, ActivationStampSecondsIntervalLength40AndLater))
 
         mStartDate = mCurrentDate
 

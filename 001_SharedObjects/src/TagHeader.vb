@@ -250,9 +250,9 @@ Public Class TagHeader
         ' A checksummed read yields the 128-byte layout and a plain read the 100-byte layout. This
         ' value is also the header size that ParseCommonHeaderFields expects.
         If checksumEnabled Then
-            headerSize = 128
+            headerSize = PC_Consts.VersionTwoHeaderSizeConst
         Else
-            headerSize = 100
+            headerSize = PC_Consts.VersionOneHeaderSizeConst
         End If
 
         ' ReDim takes an upper bound, so the buffer holds headerSize + 1 bytes, for example 101
@@ -543,7 +543,7 @@ Public Class TagHeader
         Dim valid As Boolean = True
         Dim i As Integer
 
-        If GetHeaderSize() <> 100 And GetHeaderSize() <> 128 Then
+        If GetHeaderSize() <> PC_Consts.VersionOneHeaderSizeConst And GetHeaderSize() <> PC_Consts.VersionTwoHeaderSizeConst Then
             My.Application.Log.WriteEntry("VerifyHeaderRev15: Invalid Header Size: " & GetHeaderSize(), TraceEventType.Error)
             valid = False
         End If
@@ -788,7 +788,7 @@ Public Class TagHeader
     ''' </summary>
     Public Function GetWaitB4AlertMinutes() As Integer
         ' When setting up the wait before alert time - minimum interval becomes 5.
-        Return mWaitB4Alert * 5
+        Return mWaitB4Alert * TimeCountMinutes
     End Function
 
     Public Function GetConsecutiveEvents() As Byte

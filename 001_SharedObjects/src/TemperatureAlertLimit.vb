@@ -37,7 +37,7 @@ Public Class TemperatureAlertLimit
         mTriggered = False
 
         ' XLOG Set delay before alert
-        mDelayBeforeAlert = AlertCountLimit * 5
+        mDelayBeforeAlert = AlertCountLimit * TimeCountMinutes
 
 
         mExcelColumnLimit = ExcelColumnLimit

@@ -19,8 +19,7 @@ Friend Class THIDReader
 	''' <summary>
 	''' Each group below describes one report field by name, usage page, usage, report type and
 	''' identity. Report type 0 is handled as input (reports A and B) and type 1 as output (reports
-	''' C and D) in UnBindRpt. Class_Initialize_Renamed passes the page and usage as literals rather
-	''' than these constants, so both places have to be changed together.
+	''' C and D) in UnBindRpt. Class_Initialize_Renamed creates each var from its group.
 	''' </summary>
 	Const NUMBYTES_NAME As String = "NumBytes"
 	Const NUMBYTES_USG_PG As Integer = &HFF01
@@ -124,8 +123,8 @@ Friend Class THIDReader
 	Const RECEIVEDDATA_IDENTITY As Short = 1
 	
 	''' <summary>
-	''' Matches the 10 slots of SerialNumber_Array (0 to 9). ReadInputRptA uses a literal 0 To 9 for
-	''' the same count.
+	''' Matches the 10 slots of SerialNumber_Array (0 to 9) and is the copy count used by
+	''' ReadInputRptA.
 	''' </summary>
 	Const SERIALNUMBER_REPORT_COUNT As Short = 10
 	Const SERIALNUMBER_NAME As String = "SerialNumber'"
@@ -217,39 +216,39 @@ Friend Class THIDReader
 		FInputRptB_Index = -1
 		FOutputRptC_Index = -1
 		FOutputRptD_Index = -1
-		FNumBytes.DoCreate(0, &HFF01, &H4, 1, NUMBYTES_NAME)
+		FNumBytes.DoCreate(NUMBYTES_RPT_TYPE, NUMBYTES_USG_PG, NUMBYTES_USG, NUMBYTES_IDENTITY, NUMBYTES_NAME)
 		Variable(0) = FNumBytes
-		FReceivedBlockID.DoCreate(0, &HFF00, &H3, 1, RECEIVEDBLOCKID_NAME)
+		FReceivedBlockID.DoCreate(RECEIVEDBLOCKID_RPT_TYPE, RECEIVEDBLOCKID_USG_PG, RECEIVEDBLOCKID_USG, RECEIVEDBLOCKID_IDENTITY, RECEIVEDBLOCKID_NAME)
 		Variable(1) = FReceivedBlockID
-		FReceivedLabelID.DoCreate(0, &HFF00, &H2, 1, RECEIVEDLABELID_NAME)
+		FReceivedLabelID.DoCreate(RECEIVEDLABELID_RPT_TYPE, RECEIVEDLABELID_USG_PG, RECEIVEDLABELID_USG, RECEIVEDLABELID_IDENTITY, RECEIVEDLABELID_NAME)
 		Variable(2) = FReceivedLabelID
-		FLabelChecksum.DoCreate(0, &HFF00, &H4, 1, LABELCHECKSUM_NAME)
+		FLabelChecksum.DoCreate(LABELCHECKSUM_RPT_TYPE, LABELCHECKSUM_USG_PG, LABELCHECKSUM_USG, LABELCHECKSUM_IDENTITY, LABELCHECKSUM_NAME)
 		Variable(3) = FLabelChecksum
-		FReaderChecksum.DoCreate(0, &HFF00, &H5, 1, READERCHECKSUM_NAME)
+		FReaderChecksum.DoCreate(READERCHECKSUM_RPT_TYPE, READERCHECKSUM_USG_PG, READERCHECKSUM_USG, READERCHECKSUM_IDENTITY, READERCHECKSUM_NAME)
 		Variable(4) = FReaderChecksum
-		FReceivedData.DoCreate(0, &HFF00, &H6, 1, RECEIVEDDATA_NAME)
+		FReceivedData.DoCreate(RECEIVEDDATA_RPT_TYPE, RECEIVEDDATA_USG_PG, RECEIVEDDATA_USG, RECEIVEDDATA_IDENTITY, RECEIVEDDATA_NAME)
 		Variable(5) = FReceivedData
-		FRequestedLabelID.DoCreate(1, &HFF00, &H7, 1, REQUESTEDLABELID_NAME)
+		FRequestedLabelID.DoCreate(REQUESTEDLABELID_RPT_TYPE, REQUESTEDLABELID_USG_PG, REQUESTEDLABELID_USG, REQUESTEDLABELID_IDENTITY, REQUESTEDLABELID_NAME)
 		Variable(6) = FRequestedLabelID
-		FRequestedBlockID.DoCreate(1, &HFF00, &H8, 1, REQUESTEDBLOCKID_NAME)
+		FRequestedBlockID.DoCreate(REQUESTEDBLOCKID_RPT_TYPE, REQUESTEDBLOCKID_USG_PG, REQUESTEDBLOCKID_USG, REQUESTEDBLOCKID_IDENTITY, REQUESTEDBLOCKID_NAME)
 		Variable(7) = FRequestedBlockID
-		FLabelID.DoCreate(0, &HFF01, &H2, 1, LABELID_NAME)
+		FLabelID.DoCreate(LABELID_RPT_TYPE, LABELID_USG_PG, LABELID_USG, LABELID_IDENTITY, LABELID_NAME)
 		Variable(8) = FLabelID
-		FSerialNumber.DoCreate(0, &HFF01, &H3, 1, SERIALNUMBER_NAME)
+		FSerialNumber.DoCreate(SERIALNUMBER_RPT_TYPE, SERIALNUMBER_USG_PG, SERIALNUMBER_USG, SERIALNUMBER_IDENTITY, SERIALNUMBER_NAME)
 		Variable(9) = FSerialNumber
-		FNumBlocks.DoCreate(0, &HFF01, &H5, 1, NUMBLOCKS_NAME)
+		FNumBlocks.DoCreate(NUMBLOCKS_RPT_TYPE, NUMBLOCKS_USG_PG, NUMBLOCKS_USG, NUMBLOCKS_IDENTITY, NUMBLOCKS_NAME)
 		Variable(10) = FNumBlocks
-		FStatusRequestLabelID.DoCreate(1, &HFF00, &H11, 1, STATUSREQUESTLABELID_NAME)
+		FStatusRequestLabelID.DoCreate(STATUSREQUESTLABELID_RPT_TYPE, STATUSREQUESTLABELID_USG_PG, STATUSREQUESTLABELID_USG, STATUSREQUESTLABELID_IDENTITY, STATUSREQUESTLABELID_NAME)
 		Variable(11) = FStatusRequestLabelID
-		FChecksumStatus.DoCreate(0, &HFF01, &H6, 1, CHECKSUMSTATUS_NAME)
+		FChecksumStatus.DoCreate(CHECKSUMSTATUS_RPT_TYPE, CHECKSUMSTATUS_USG_PG, CHECKSUMSTATUS_USG, CHECKSUMSTATUS_IDENTITY, CHECKSUMSTATUS_NAME)
 		Variable(12) = FChecksumStatus
-		FLabelIDStatus.DoCreate(0, &HFF01, &H7, 1, LABELIDSTATUS_NAME)
+		FLabelIDStatus.DoCreate(LABELIDSTATUS_RPT_TYPE, LABELIDSTATUS_USG_PG, LABELIDSTATUS_USG, LABELIDSTATUS_IDENTITY, LABELIDSTATUS_NAME)
 		Variable(13) = FLabelIDStatus
-		FStatusRequest.DoCreate(1, &HFF00, &HF, 1, STATUSREQUEST_NAME)
+		FStatusRequest.DoCreate(STATUSREQUEST_RPT_TYPE, STATUSREQUEST_USG_PG, STATUSREQUEST_USG, STATUSREQUEST_IDENTITY, STATUSREQUEST_NAME)
 		Variable(14) = FStatusRequest
-		FEraseRequest.DoCreate(1, &HFF00, &H10, 1, ERASEREQUEST_NAME)
+		FEraseRequest.DoCreate(ERASEREQUEST_RPT_TYPE, ERASEREQUEST_USG_PG, ERASEREQUEST_USG, ERASEREQUEST_IDENTITY, ERASEREQUEST_NAME)
 		Variable(15) = FEraseRequest
-		FFirmwareUpgradeRequest.DoCreate(1, &HFF00, &H13, 1, FIRMWAREUPGRADEREQUEST_NAME)
+		FFirmwareUpgradeRequest.DoCreate(FIRMWAREUPGRADEREQUEST_RPT_TYPE, FIRMWAREUPGRADEREQUEST_USG_PG, FIRMWAREUPGRADEREQUEST_USG, FIRMWAREUPGRADEREQUEST_IDENTITY, FIRMWAREUPGRADEREQUEST_NAME)
 		Variable(16) = FFirmwareUpgradeRequest
 		' Gives each instance its own id, exposed read-only through ClassDebugID.
 		mlClassDebugID = GetNextClassDebugID()
@@ -415,7 +414,7 @@ Friend Class THIDReader
             Me.HIDagent.SetCurrentRptNum(Me.FInputRptA_Index)
             success = Me.HIDagent.ReadAndUnpackRpt()
             Me.HIDagent.SetCurrentVarNum(Me.FSerialNumber_Index)
-            For Index = 0 To 9
+            For Index = 0 To SERIALNUMBER_REPORT_COUNT - 1
                 Me.SerialNumber_Array(Index) = Me.HIDagent.GetCurrentVar_ValArray(Index)
             Next
         End If
@@ -589,14 +588,14 @@ Friend Class THIDReader
     End Function
 
     ''' <summary>
-    ''' Starts from STATUSREQUESTLABELID_USG, which is &amp;H11 = 17, the table size. It subtracts
+    ''' Starts from NUM_OF_VARS, which is 17, the table size. It subtracts
     ''' one for each var that is bound or belongs to another identity. With FDeviceIdentity 1 and 15
     ''' of 17 bound, the result is 2. While FDeviceIdentity is still 0, every identity-1 var counts
     ''' as foreign, so the result is 0 even with nothing bound.
     ''' </summary>
     Public Function UnboundVarCount() As Integer
         Dim i As Short
-        UnboundVarCount = STATUSREQUESTLABELID_USG
+        UnboundVarCount = NUM_OF_VARS
         For i = 0 To NUM_OF_VARS - 1
             If Variable(i).IsBound Or ((Variable(i).VarIdentity <> FDeviceIdentity) And (Variable(i).VarIdentity <> 3)) Then UnboundVarCount = UnboundVarCount - 1
         Next
@@ -609,7 +608,7 @@ Friend Class THIDReader
 	''' </summary>
 	Public Function VariableCount() As Integer
 		Dim i As Short
-		VariableCount = STATUSREQUESTLABELID_USG
+		VariableCount = NUM_OF_VARS
 		For i = 0 To NUM_OF_VARS - 1
             If Variable(i).VarIdentity <> DeviceIdentity And Variable(i).VarIdentity <> 3 Then VariableCount = VariableCount - 1
 		Next 
@@ -618,45 +617,41 @@ Friend Class THIDReader
 	Private Function FindVar(ByRef AVarIndex As Integer) As TOneHidVar
 		Dim i As Short
 		Dim Var1 As TOneHidVar
-		Dim Dummy1 As Boolean
+		Dim Found As Boolean
 		
 		FindVar = Nothing
 		i = 0
-		Dummy1 = False
+		Found = False
 		Do 
 			Var1 = Variable(i)
 			If AVarIndex = Var1.VarIndex Then
-				Dummy1 = True
+				Found = True
 				FindVar = Var1
 			End If
 			i = i + 1
-		Loop Until (Dummy1 Or (i >= STATUSREQUESTLABELID_USG))
+		Loop Until (Found Or (i >= NUM_OF_VARS))
 	End Function
 
     ''' <summary>
-    ''' The vendor ID check always runs, and the product ID check runs because dummy1 is True. The
-    ''' manufacturer, product, version and serial checks run only when dummy2 is True, and it is
-    ''' False. Any error from the agent calls jumps to JUMP. The function result then holds whatever
+    ''' Each identity check runs only while its MATCH_ flag in PC_Consts is True, so only the vendor
+    ''' and product IDs are checked. Any error from the agent calls jumps to JUMP. The function result then holds whatever
     ''' it had at that point, which is True if the vendor ID call itself failed.
     ''' </summary>
     Private Function DeviceIsMatched() As Boolean
-        Dim dummy1 As Boolean, dummy2 As Boolean
-        dummy1 = True
-        dummy2 = False
         On Error GoTo JUMP
         DeviceIsMatched = True
-        If DeviceIsMatched Then DeviceIsMatched = (1240 = HIDagent.CurrentIntf_VID())
-        If DeviceIsMatched And dummy1 Then DeviceIsMatched = (&HFECC = HIDagent.CurrentIntf_PID())
-        If DeviceIsMatched And dummy2 Then DeviceIsMatched = ("WeldaRio, Inc." = HIDagent.CurrentIntf_Mfr())
-        If DeviceIsMatched And dummy2 Then DeviceIsMatched = ("WeldaRio Contact USB Reader" = HIDagent.CurrentIntf_Prod())
-        If DeviceIsMatched And dummy2 Then DeviceIsMatched = (1 = HIDagent.CurrentIntf_Version())
-        If DeviceIsMatched And dummy2 Then DeviceIsMatched = ("" = HIDagent.CurrentIntf_Serial())
+        If DeviceIsMatched And MATCH_MY_VID Then DeviceIsMatched = (MY_VID = HIDagent.CurrentIntf_VID())
+        If DeviceIsMatched And MATCH_MY_PID Then DeviceIsMatched = (MY_PID = HIDagent.CurrentIntf_PID())
+        If DeviceIsMatched And MATCH_MY_MFR Then DeviceIsMatched = (MY_MFR = HIDagent.CurrentIntf_Mfr())
+        If DeviceIsMatched And MATCH_MY_PROD Then DeviceIsMatched = (MY_PROD = HIDagent.CurrentIntf_Prod())
+        If DeviceIsMatched And MATCH_MY_VER Then DeviceIsMatched = (MY_VER = HIDagent.CurrentIntf_Version())
+        If DeviceIsMatched And MATCH_MY_SER Then DeviceIsMatched = (MY_SER = HIDagent.CurrentIntf_Serial())
         Exit Function
 
 JUMP:
-        Dim errorNumber As Integer = 9999
+        Dim errorNumber As Integer = MyUnhandledError
         Dim errorDesc As String = "THIDReader:DeviceIsMatched Method"
-        ' Error 9999 with the method name is passed on through modErrorHandling.RaiseError, like
+        ' Error MyUnhandledError with the method name is passed on through modErrorHandling.RaiseError, like
         ' every property handler in this class.
         modErrorHandling.RaiseError((errorNumber), (errorDesc))
     End Function
@@ -672,7 +667,7 @@ JUMP:
 	
 	''' <summary>
 	''' Scans the table from slot 0 and stops at the first var whose HidHandle equals the argument,
-	''' or after all 17 (the STATUSREQUESTLABELID_USG bound).
+	''' or after all 17 (NUM_OF_VARS).
 	''' </summary>
 	Public Function HasHandle(ByRef AHidHandle As Integer) As Boolean
 		Dim i As Short
@@ -684,19 +679,19 @@ JUMP:
 			Var1 = Variable(i)
 			HasHandle = (Var1.HidHandle = AHidHandle)
 			i = i + 1
-		Loop Until (HasHandle Or (i >= STATUSREQUESTLABELID_USG))
+		Loop Until (HasHandle Or (i >= NUM_OF_VARS))
 	End Function
 	
 	''' <summary>
-	''' Counts down from 17 (STATUSREQUESTLABELID_USG). An already-bound var counts as done without
-	''' binding again, so repeated calls return the same count. The loop bound ERASEREQUEST_USG is
-	''' &amp;H10 = 16, which covers slots 0 to 16, the whole table.
+	''' Counts down from 17 (NUM_OF_VARS). An already-bound var counts as done without binding
+	''' again, so repeated calls return the same count. The loop covers slots 0 to 16, the whole
+	''' table.
 	''' </summary>
 	Private Function BindAllVars() As Integer
         Dim var1 As TOneHidVar
 		Dim j As Short
-        BindAllVars = STATUSREQUESTLABELID_USG
-        For j = 0 To ERASEREQUEST_USG
+        BindAllVars = NUM_OF_VARS
+        For j = 0 To NUM_OF_VARS - 1
             var1 = Variable(j)
             If var1.IsBound Then
                 BindAllVars = BindAllVars - 1
@@ -775,9 +770,9 @@ JUMP:
 	
 	''' <summary>
 	''' Every property below follows this pattern. Get returns the field and Set replaces it, and
-	''' any error is passed on as 9999 through modErrorHandling.RaiseError. Set replaces only the F
-	''' field and not its Variable slot. The binding loops keep using the old object, while methods
-	''' that read through the property see the new one.
+	''' any error is passed on as MyUnhandledError through modErrorHandling.RaiseError. Set replaces
+	''' only the F field and not its Variable slot. The binding loops keep using the old object, while
+	''' methods that read through the property see the new one.
 	''' </summary>
 	Public Property NumBytes() As TOneHidVar
 		Get
@@ -786,7 +781,7 @@ JUMP:
 			Exit Property
 			
 JUMP: 
-			Dim errorNumber As Integer = 9999
+			Dim errorNumber As Integer = MyUnhandledError
 			Dim errorDesc As String = "THIDReader:NumBytes Property Get"
 			modErrorHandling.RaiseError((errorNumber), (errorDesc))
 		End Get
@@ -796,7 +791,7 @@ JUMP:
 			Exit Property
 			
 JUMP: 
-			Dim errorNumber As Integer = 9999
+			Dim errorNumber As Integer = MyUnhandledError
 			Dim errorDesc As String = "THIDReader:NumBytes Property Set"
 			modErrorHandling.RaiseError((errorNumber), (errorDesc))
 		End Set
@@ -809,7 +804,7 @@ JUMP:
 			Exit Property
 			
 JUMP: 
-			Dim errorNumber As Integer = 9999
+			Dim errorNumber As Integer = MyUnhandledError
 			Dim errorDesc As String = "THIDReader:ReceivedBlockID Property Get"
 			modErrorHandling.RaiseError((errorNumber), (errorDesc))
 		End Get
@@ -819,7 +814,7 @@ JUMP:
 			Exit Property
 			
 JUMP: 
-			Dim errorNumber As Integer = 9999
+			Dim errorNumber As Integer = MyUnhandledError
 			Dim errorDesc As String = "THIDReader:ReceivedBlockID Property Set"
 			modErrorHandling.RaiseError((errorNumber), (errorDesc))
 		End Set
@@ -832,7 +827,7 @@ JUMP:
 			Exit Property
 			
 JUMP: 
-			Dim errorNumber As Integer = 9999
+			Dim errorNumber As Integer = MyUnhandledError
 			Dim errorDesc As String = "THIDReader:ReceivedLabelID Property Get"
 			modErrorHandling.RaiseError((errorNumber), (errorDesc))
 		End Get
@@ -842,7 +837,7 @@ JUMP:
 			Exit Property
 			
 JUMP: 
-			Dim errorNumber As Integer = 9999
+			Dim errorNumber As Integer = MyUnhandledError
 			Dim errorDesc As String = "THIDReader:ReceivedLabelID Property Set"
 			modErrorHandling.RaiseError((errorNumber), (errorDesc))
 		End Set
@@ -855,7 +850,7 @@ JUMP:
 			Exit Property
 			
 JUMP: 
-			Dim errorNumber As Integer = 9999
+			Dim errorNumber As Integer = MyUnhandledError
 			Dim errorDesc As String = "THIDReader:LabelChecksum Property Get"
 			modErrorHandling.RaiseError((errorNumber), (errorDesc))
 		End Get
@@ -865,7 +860,7 @@ JUMP:
 			Exit Property
 			
 JUMP: 
-			Dim errorNumber As Integer = 9999
+			Dim errorNumber As Integer = MyUnhandledError
 			Dim errorDesc As String = "THIDReader:LabelChecksum Property Set"
 			modErrorHandling.RaiseError((errorNumber), (errorDesc))
 		End Set
@@ -878,7 +873,7 @@ JUMP:
 			Exit Property
 			
 JUMP: 
-			Dim errorNumber As Integer = 9999
+			Dim errorNumber As Integer = MyUnhandledError
 			Dim errorDesc As String = "THIDReader:ReaderChecksum Property Get"
 			modErrorHandling.RaiseError((errorNumber), (errorDesc))
 		End Get
@@ -888,7 +883,7 @@ JUMP:
 			Exit Property
 			
 JUMP: 
-			Dim errorNumber As Integer = 9999
+			Dim errorNumber As Integer = MyUnhandledError
 			Dim errorDesc As String = "THIDReader:ReaderChecksum Property Set"
 			modErrorHandling.RaiseError((errorNumber), (errorDesc))
 		End Set
@@ -901,7 +896,7 @@ JUMP:
 			Exit Property
 			
 JUMP: 
-			Dim errorNumber As Integer = 9999
+			Dim errorNumber As Integer = MyUnhandledError
 			Dim errorDesc As String = "THIDReader:RequestedLabelID Property Get"
 			modErrorHandling.RaiseError((errorNumber), (errorDesc))
 		End Get
@@ -911,7 +906,7 @@ JUMP:
 			Exit Property
 			
 JUMP: 
-			Dim errorNumber As Integer = 9999
+			Dim errorNumber As Integer = MyUnhandledError
 			Dim errorDesc As String = "THIDReader:RequestedLabelID Property Set"
 			modErrorHandling.RaiseError((errorNumber), (errorDesc))
 		End Set
@@ -924,7 +919,7 @@ JUMP:
 			Exit Property
 			
 JUMP: 
-			Dim errorNumber As Integer = 9999
+			Dim errorNumber As Integer = MyUnhandledError
 			Dim errorDesc As String = "THIDReader:RequestedBlockID Property Get"
 			modErrorHandling.RaiseError((errorNumber), (errorDesc))
 		End Get
@@ -934,7 +929,7 @@ JUMP:
 			Exit Property
 			
 JUMP: 
-			Dim errorNumber As Integer = 9999
+			Dim errorNumber As Integer = MyUnhandledError
 			Dim errorDesc As String = "THIDReader:RequestedBlockID Property Set"
 			modErrorHandling.RaiseError((errorNumber), (errorDesc))
 		End Set
@@ -950,7 +945,7 @@ JUMP:
 			Exit Property
 			
 JUMP: 
-			Dim errorNumber As Integer = 9999
+			Dim errorNumber As Integer = MyUnhandledError
 			Dim errorDesc As String = "THIDReader:LabelID Property Get"
 			modErrorHandling.RaiseError((errorNumber), (errorDesc))
 		End Get
@@ -960,7 +955,7 @@ JUMP:
 			Exit Property
 			
 JUMP: 
-			Dim errorNumber As Integer = 9999
+			Dim errorNumber As Integer = MyUnhandledError
 			Dim errorDesc As String = "THIDReader:LabelID Property Set"
 			modErrorHandling.RaiseError((errorNumber), (errorDesc))
 		End Set
@@ -973,7 +968,7 @@ JUMP:
 			Exit Property
 			
 JUMP: 
-			Dim errorNumber As Integer = 9999
+			Dim errorNumber As Integer = MyUnhandledError
 			Dim errorDesc As String = "THIDReader:NumBlocks Property Get"
 			modErrorHandling.RaiseError((errorNumber), (errorDesc))
 		End Get
@@ -983,7 +978,7 @@ JUMP:
 			Exit Property
 			
 JUMP: 
-			Dim errorNumber As Integer = 9999
+			Dim errorNumber As Integer = MyUnhandledError
 			Dim errorDesc As String = "THIDReader:NumBlocks Property Set"
 			modErrorHandling.RaiseError((errorNumber), (errorDesc))
 		End Set
@@ -1000,7 +995,7 @@ JUMP:
 			Exit Property
 			
 JUMP: 
-			Dim errorNumber As Integer = 9999
+			Dim errorNumber As Integer = MyUnhandledError
 			Dim errorDesc As String = "THIDReader:StatusRequestLabelID Property Get"
 			modErrorHandling.RaiseError((errorNumber), (errorDesc))
 		End Get
@@ -1010,7 +1005,7 @@ JUMP:
 			Exit Property
 			
 JUMP: 
-			Dim errorNumber As Integer = 9999
+			Dim errorNumber As Integer = MyUnhandledError
 			Dim errorDesc As String = "THIDReader:StatusRequestLabelID Property Set"
 			modErrorHandling.RaiseError((errorNumber), (errorDesc))
 		End Set
@@ -1023,7 +1018,7 @@ JUMP:
 			Exit Property
 			
 JUMP: 
-			Dim errorNumber As Integer = 9999
+			Dim errorNumber As Integer = MyUnhandledError
 			Dim errorDesc As String = "THIDReader:ChecksumStatus Property Get"
 			modErrorHandling.RaiseError((errorNumber), (errorDesc))
 		End Get
@@ -1033,7 +1028,7 @@ JUMP:
 			Exit Property
 			
 JUMP: 
-			Dim errorNumber As Integer = 9999
+			Dim errorNumber As Integer = MyUnhandledError
 			Dim errorDesc As String = "THIDReader:ChecksumStatus Property Set"
 			modErrorHandling.RaiseError((errorNumber), (errorDesc))
 		End Set
@@ -1050,7 +1045,7 @@ JUMP:
             Exit Property
 
 JUMP:
-            Dim errorNumber As Integer = 9999
+            Dim errorNumber As Integer = MyUnhandledError
             Dim errorDesc As String = "THIDReader:LabelIDStatus Property Get"
             modErrorHandling.RaiseError((errorNumber), (errorDesc))
         End Get
@@ -1060,7 +1055,7 @@ JUMP:
             Exit Property
 
 JUMP:
-            Dim errorNumber As Integer = 9999
+            Dim errorNumber As Integer = MyUnhandledError
             Dim errorDesc As String = "THIDReader:LabelIDStatus Property Set"
             modErrorHandling.RaiseError((errorNumber), (errorDesc))
         End Set
@@ -1073,7 +1068,7 @@ JUMP:
             Exit Property
 
 JUMP:
-            Dim errorNumber As Integer = 9999
+            Dim errorNumber As Integer = MyUnhandledError
             Dim errorDesc As String = "THIDReader:StatusRequest Property Get"
             modErrorHandling.RaiseError((errorNumber), (errorDesc))
         End Get
@@ -1083,7 +1078,7 @@ JUMP:
             Exit Property
 
 JUMP:
-            Dim errorNumber As Integer = 9999
+            Dim errorNumber As Integer = MyUnhandledError
             Dim errorDesc As String = "THIDReader:StatusRequest Property Set"
             modErrorHandling.RaiseError((errorNumber), (errorDesc))
         End Set
@@ -1099,7 +1094,7 @@ JUMP:
             Exit Property
 
 JUMP:
-            Dim errorNumber As Integer = 9999
+            Dim errorNumber As Integer = MyUnhandledError
             Dim errorDesc As String = "THIDReader:EraseRequest Property Get"
             modErrorHandling.RaiseError((errorNumber), (errorDesc))
         End Get
@@ -1109,7 +1104,7 @@ JUMP:
             Exit Property
 
 JUMP:
-            Dim errorNumber As Integer = 9999
+            Dim errorNumber As Integer = MyUnhandledError
             Dim errorDesc As String = "THIDReader:EraseRequest Property Set"
             modErrorHandling.RaiseError((errorNumber), (errorDesc))
         End Set
@@ -1122,7 +1117,7 @@ JUMP:
             Exit Property
 
 JUMP:
-            Dim errorNumber As Integer = 9999
+            Dim errorNumber As Integer = MyUnhandledError
             Dim errorDesc As String = "THIDReader:FirmwareUpgradeRequest Property Get"
             modErrorHandling.RaiseError((errorNumber), (errorDesc))
         End Get
@@ -1132,7 +1127,7 @@ JUMP:
             Exit Property
 
 JUMP:
-            Dim errorNumber As Integer = 9999
+            Dim errorNumber As Integer = MyUnhandledError
             Dim errorDesc As String = "THIDReader:FirmwareUpgradeRequest Property Set"
             modErrorHandling.RaiseError((errorNumber), (errorDesc))
         End Set

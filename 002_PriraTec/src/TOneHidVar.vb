@@ -7,8 +7,8 @@ Option Explicit On
 ''' the indices back to -1. Value and scale-mode access is forwarded to the agent by variable index,
 ''' while Update reads or sends the whole report that holds the variable. The agent works through a
 ''' current-variable and current-report number that any call may change, so each method sets that
-''' number just before the call that depends on it. Errors go to RaiseError with code 9999 and the
-''' method's name, and the method then returns whatever result it had already assigned.
+''' number just before the call that depends on it. Errors go to RaiseError with MyUnhandledError and
+''' the method's name, and the method then returns whatever result it had already assigned.
 ''' </summary>
 Friend Class TOneHidVar
 	' reports' vs ...
@@ -259,7 +259,7 @@ PROC_EXIT:
             Exit Property
 
 PROC_ERR:
-            RaiseError(9999, "OneHidVar:ScaledValue Property Get")
+            RaiseError(MyUnhandledError, "OneHidVar:ScaledValue Property Get")
             GoTo PROC_EXIT
 
         End Get
@@ -277,7 +277,7 @@ PROC_EXIT:
             Exit Property
 
 PROC_ERR:
-            RaiseError(9999, "OneHidVar:ScaledValue Property Let")
+            RaiseError(MyUnhandledError, "OneHidVar:ScaledValue Property Let")
             GoTo PROC_EXIT
         End Set
     End Property
@@ -357,7 +357,7 @@ PROC_EXIT:
         Exit Function
 
 PROC_ERR:
-        RaiseError(9999, "OneHidVar:IsButton Method")
+        RaiseError(MyUnhandledError, "OneHidVar:IsButton Method")
         GoTo PROC_EXIT
     End Function
 
@@ -371,7 +371,7 @@ PROC_EXIT:
         Exit Function
 
 PROC_ERR:
-        RaiseError(9999, "OneHidVar:Volatile Method")
+        RaiseError(MyUnhandledError, "OneHidVar:Volatile Method")
         GoTo PROC_EXIT
     End Function
 
@@ -385,7 +385,7 @@ PROC_EXIT:
         Exit Function
 
 PROC_ERR:
-        RaiseError(9999, "OneHidVar:NoWrap Method")
+        RaiseError(MyUnhandledError, "OneHidVar:NoWrap Method")
         GoTo PROC_EXIT
     End Function
 
@@ -398,7 +398,7 @@ PROC_EXIT:
         Exit Function
 
 PROC_ERR:
-        RaiseError(9999, "OneHidVar:NoPrefState Method")
+        RaiseError(MyUnhandledError, "OneHidVar:NoPrefState Method")
         GoTo PROC_EXIT
     End Function
 
@@ -411,7 +411,7 @@ PROC_EXIT:
         Exit Function
 
 PROC_ERR:
-        RaiseError(9999, "OneHidVar:Linear Method")
+        RaiseError(MyUnhandledError, "OneHidVar:Linear Method")
         GoTo PROC_EXIT
     End Function
 
@@ -424,7 +424,7 @@ PROC_EXIT:
         Exit Function
 
 PROC_ERR:
-        RaiseError(9999, "OneHidVar:HasNullState Method")
+        RaiseError(MyUnhandledError, "OneHidVar:HasNullState Method")
         GoTo PROC_EXIT
     End Function
 
@@ -437,7 +437,7 @@ PROC_EXIT:
         Exit Function
 
 PROC_ERR:
-        RaiseError(9999, "OneHidVar:BitsNotBuffer Method")
+        RaiseError(MyUnhandledError, "OneHidVar:BitsNotBuffer Method")
         GoTo PROC_EXIT
     End Function
 
@@ -450,7 +450,7 @@ PROC_EXIT:
         Exit Function
 
 PROC_ERR:
-        RaiseError(9999, "OneHidVar:ArrayNotVariable Method")
+        RaiseError(MyUnhandledError, "OneHidVar:ArrayNotVariable Method")
         GoTo PROC_EXIT
     End Function
 
@@ -463,7 +463,7 @@ PROC_EXIT:
         Exit Function
 
 PROC_ERR:
-        RaiseError(9999, "OneHidVar:AbsoluteNotRelative Method")
+        RaiseError(MyUnhandledError, "OneHidVar:AbsoluteNotRelative Method")
         GoTo PROC_EXIT
     End Function
 
@@ -476,7 +476,7 @@ PROC_EXIT:
         Exit Function
 
 PROC_ERR:
-        RaiseError(9999, "OneHidVar:SizeInBits Method")
+        RaiseError(MyUnhandledError, "OneHidVar:SizeInBits Method")
         GoTo PROC_EXIT
     End Function
 
@@ -491,7 +491,7 @@ PROC_EXIT:
         Exit Function
 
 PROC_ERR:
-        RaiseError(9999, "OneHidVar:IsBound Method")
+        RaiseError(MyUnhandledError, "OneHidVar:IsBound Method")
         GoTo PROC_EXIT
     End Function
 
@@ -531,7 +531,7 @@ PROC_EXIT:
         Exit Function
 
 PROC_ERR:
-        RaiseError(9999, "OneHidVar:Update Method")
+        RaiseError(MyUnhandledError, "OneHidVar:Update Method")
         GoTo PROC_EXIT
 
     End Function
@@ -558,7 +558,7 @@ PROC_EXIT:
         Exit Sub
 
 PROC_ERR:
-        RaiseError(9999, "OneHidVar:UnBind Method")
+        RaiseError(MyUnhandledError, "OneHidVar:UnBind Method")
         GoTo PROC_EXIT
 
     End Sub
@@ -611,7 +611,7 @@ PROC_EXIT:
         Exit Function
 
 PROC_ERR:
-        RaiseError(9999, "OneHidVar:Bind Method")
+        RaiseError(MyUnhandledError, "OneHidVar:Bind Method")
         GoTo PROC_EXIT
 
     End Function

@@ -1,4 +1,4 @@
-Imports PriraTec.ReaderData
+Imports SharedObjects.ReaderData
 Imports System.Configuration
 Imports SharedObjects
 Imports System.Xml
@@ -287,12 +287,11 @@ Public Class DraleRio
     ''' matches. Returns False when none open; any that do open are reported through OnOpenIntf.
     ''' </summary>
     Private Function OpenOurHid() As Boolean
-        Me.HIDagent.VID_To_Match = &H4D8
-        Me.HIDagent.PID_to_Match = &HFECC
+        Me.HIDagent.VID_To_Match = MY_VID
+        Me.HIDagent.PID_to_Match = MY_PID
         Me.HIDagent.SearchOnPID = True
         Me.HIDagent.SearchOnVID = True
-        Dim b As Boolean = Me.HIDagent.OpenAllMatchingIntfs()
-        Return b
+        Return Me.HIDagent.OpenAllMatchingIntfs()
     End Function
 
     ''' <summary>
@@ -405,7 +404,6 @@ Public Class DraleRio
                 reader = CType(HIDReader(iReader), THIDReader)
                 Dim iSelect As Integer = HIDagent.SelectOpenedIntf(iReader - 1)
                 HIDagent.SetCurrentIntfNum(iSelect)
-                Dim intfHandle As Integer = HIDagent.CurrentIntf_Handle()
                 reader.ReBind(Me.HIDagent)
             Next
             ' Passing False lists the labels unchecked and, unlike DisplayFormInStartingState,
@@ -557,13 +555,13 @@ Public Class DraleRio
     Public Function GetApplicationVersionString() As String
         ' Example: if the number part is 2.3.4, VersionIndicator returns a and sIncludeMKT is on,
         ' the result is 2.3.4am.
-        Dim _s As String = GetApplicationVersionNumber()
-        _s &= m_CustomFunctionalityHandler.VersionIndicator
+        Dim version As String = GetApplicationVersionNumber()
+        version &= m_CustomFunctionalityHandler.VersionIndicator
 
         If My.Settings.sIncludeMKT Then
-            _s &= m_szMKTVersionIndicator
+            version &= m_szMKTVersionIndicator
         End If
-        Return _s
+        Return version
     End Function
 
     ''' <summary>
@@ -851,19 +849,17 @@ Public Class DraleRio
     Private Function GetLabelDataBlock(ByVal LabelStatusEntry As LabelStatus, ByVal blockIndex As Integer, _
                                        ByRef rawData As ReaderData, ByRef device As THIDReader) As Boolean
         ' x receives the block's values from GetData; the array holds 63 values, indices 0 to 62.
-        Dim x(62), y(62) As Integer
+        Dim x(62) As Integer
 
         Dim bRtn As Boolean
         Dim iLabel As Byte
-        Dim major As Byte
-        Dim minor As Byte
-        Dim build As Int16
-        Dim beta As Byte
-        Dim skipCount As Integer = 1
+        Dim labelChecksum As Byte
+        Dim readerChecksum As Byte
+        Dim blockID As Int16
 
 
         If device.SendDataRequest(LabelStatusEntry.iLabel, blockIndex) Then
-            If device.GetData(iLabel, build, major, minor, x) Then
+            If device.GetData(iLabel, blockID, labelChecksum, readerChecksum, x) Then
                 ' When checksums are off for this label but a block starts with two &HFF values,
                 ' the label is switched to checksum mode and flagged as having an invalid reader
                 ' checksum. The flag stays set for later blocks, and ParseLabel reports label
@@ -876,7 +872,7 @@ Public Class DraleRio
                 End If
                 ' The block counts only if the reader answered the request, returned data, and
                 ' ReaderData accepted the block at this index.
-                If rawData.AddBlockToLabel(blockIndex, major, minor, x) Then
+                If rawData.AddBlockToLabel(blockIndex, labelChecksum, readerChecksum, x) Then
                     bRtn = True
                 Else
                     bRtn = False
@@ -903,10 +899,7 @@ Public Class DraleRio
 
         Dim strSN As String
         Dim iNumBadChecksums As Integer
-        Dim iList As Integer
-        Dim checksumInvalid As Boolean
-        Dim labelChecksumStatus As Integer
-        Dim ReaderChecksumStatus As Integer
+        Dim iNumBadReaderChecksums As Integer
 
         strSN = "unknown"
         gReaderData.ParseLabel(chkPQI.Checked)
@@ -923,10 +916,10 @@ Public Class DraleRio
         End If
 
         iNumBadChecksums = 0
-        iList = 0
+        iNumBadReaderChecksums = 0
         ' Both counts are output arguments: the number of bad label checksums and the count of
         ' reader checksum problems.
-        gReaderData.mLabelInfo.ValidateChecksums(iNumBadChecksums, iList)
+        gReaderData.mLabelInfo.ValidateChecksums(iNumBadChecksums, iNumBadReaderChecksums)
 
         ' If we have bad label checksums, and the Reader checksums are not invalid, then the data was edited and submitted online, so 
         ' the checksum was regenerated without the label checksum since the values could have valid changes.
@@ -936,7 +929,7 @@ Public Class DraleRio
 
         ' must do this after we display the device checksum error message - 
         ' this will cause the status control to reset the message
-        If iList > 0 Then
+        If iNumBadReaderChecksums > 0 Then
             msgError(String.Format(My.Resources.ErrorReaderChecksumCaption & ": " & My.Resources.ErrorReaderChecksum, strSN))
         End If
 
@@ -971,7 +964,7 @@ Public Class DraleRio
         If HIDReader.Count = 1 Then
             Device = HIDReader(1)
             ProgressBar.Minimum = 0
-            ProgressBar.Maximum = 16
+            ProgressBar.Maximum = MaxLabelsConstContact
             ProgressBar.Value = 0
             ProgressBar.Step = 1
             Dim bSuccess As Boolean
@@ -1589,23 +1582,21 @@ Public Class DraleRio
     ''' each step is skipped once the user has cancelled.
     ''' </summary>
     Private Sub SaveExcelData(ByVal LabelRecv As LabelsRecvClass, ByVal stats As StatsClass)
-        Dim recv As LabelsRecvClass = LabelRecv
         If IsCancel() Then
             Exit Sub
         End If
 
-        StatusInfo(recv.SerialNumber & " opening Excel file")
+        StatusInfo(LabelRecv.SerialNumber & " opening Excel file")
 
         mExcelData.SetupTag(gReaderData.mLabelInfo.mHeader.GetSerialNumber(), cmbTemperatureScale.SelectedItem.ToString)
         If IsCancel() Then
             Exit Sub
         End If
 
-        GraphLabel(recv.RecvInfo, recv.SerialNumber, stats)
+        GraphLabel(LabelRecv.RecvInfo, LabelRecv.SerialNumber, stats)
         If IsCancel() Then
             Exit Sub
         End If
-        recv = Nothing
     End Sub
 
     ''' <summary>
@@ -1643,8 +1634,6 @@ Public Class DraleRio
     ''' versions.
     ''' </summary>
     Private Sub GraphLabel(ByVal RecvInfo As RecvInfoClass, ByVal currentSerialNumber As String, ByVal pStats As StatsClass)
-        Dim minY As Integer
-        Dim maxY As Integer
         Dim graphData As Boolean
         If gReaderData.mLabelInfo.mData.GetHardData().MaxItemIndex <= 0 Then
             ' no hard data
@@ -1719,7 +1708,6 @@ Public Class DraleRio
         ' configuration decides the output layout. The writer is closed in Finally, also when a
         ' limit is invalid.
         Dim hdata As TagData.HardData = gReaderData.mLabelInfo.GetHardData()
-        Dim sheetTagHardData(,) As Object = Nothing
         Dim info As TagHeader = gReaderData.mLabelInfo.mHeader
         Dim data As TagData = gReaderData.mLabelInfo.mData
         Try
@@ -1805,8 +1793,8 @@ Public Class DraleRio
                                 ' Both header values are multiplied by 5, the same step used below
                                 ' to space temperature points in minutes; a stored 6 is written as
                                 ' 30.
-                                WriteAttributeIfExists(writer, label.WaitBeforeAlert, CStr(info.GetWaitB4Alert() * 5))
-                                WriteAttributeIfExists(writer, label.TemperatureRecordInterval, CStr(info.GetMaxTimeBetweenWrite * 5))
+                                WriteAttributeIfExists(writer, label.WaitBeforeAlert, CStr(info.GetWaitB4Alert() * TimeCountMinutes))
+                                WriteAttributeIfExists(writer, label.TemperatureRecordInterval, CStr(info.GetMaxTimeBetweenWrite * TimeCountMinutes))
                                 WriteAttributeIfExists(writer, label.LabelActivationDateTime, data.GetStartDate().ToString("s"))
                                 WriteAttributeIfExists(writer, label.RecvDateTime, GetUTC(RecvInfo.RecvDateTime, RecvInfo.RecvTimeZone).ToString("s"))
                                 WriteAttributeIfExists(writer, label.RecvDestination, RecvInfo.RecvDestination)
@@ -1921,7 +1909,7 @@ Public Class DraleRio
                                         For iTemp As Integer = 0 To hdata.Item(iSheet).Count - 1
                                             .WriteStartElement(point.Tag)
                                             WriteAttributeIfExists(writer, point.Time, currentDate.ToString("s"))
-                                            currentDate = currentDate.AddMinutes(5)
+                                            currentDate = currentDate.AddMinutes(TimeCountMinutes)
                                             WriteAttributeIfExists(writer, point.Temp, hdata.Item(iSheet).Temperature)
                                             WriteAttributeIfExists(writer, point.PQIPct, hdata.Item(iSheet).PQIPercent)
                                             .WriteEndElement()

@@ -357,7 +357,7 @@ Public Class ExcelData
             If Excursion.AlertLimit.IsCumulative And cellIndexAry(Excursion.AlertLimit.ExcelColumnTimer) > 0 Then
                 excursionCellIndex = cellIndexAry(Excursion.AlertLimit.ExcelColumnTimer)
             Else
-                excursionCellIndex = 5
+                excursionCellIndex = TimeCountMinutes
             End If
 
             ' Each row inside the excursion adds 5 minutes. Example: a cumulative excursion over
@@ -365,7 +365,7 @@ Public Class ExcelData
             ' column starts at 0:20.
             For Index As Integer = Excursion.iSoftStart To Excursion.iSoftEnd
                 AryData(Index, Excursion.AlertLimit.ExcelColumnTimer) = " " & HoursMinutes(excursionCellIndex)
-                excursionCellIndex += 5
+                excursionCellIndex += TimeCountMinutes
                 cellIndexAry(Excursion.AlertLimit.ExcelColumnTimer) = excursionCellIndex
             Next
         Next

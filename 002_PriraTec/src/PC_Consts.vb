@@ -31,15 +31,11 @@ Module PC_Consts
    Public Const BlockSizeConst As Integer = 62
 
    Public Const MaxDataBlockConst As Integer = 128
-   ''' <summary>
-   ''' Derived from the block size: 62 + 38 = 100, so changing BlockSizeConst moves this header size
-   ''' too. The version-two header is a fixed 128 instead.
-   ''' </summary>
-   Public Const VersionOneHeaderSizeConst As Integer = BlockSizeConst + 38
+   Public Const VersionOneHeaderSizeConst As Integer = 100
    Public Const VersionTwoHeaderSizeConst As Integer = 128
 
    ''' <summary>
-   ''' Integer division: 128 \ 2 = 64. An odd MaxDataBlockConst would drop the remainder.
+   ''' BlockSizeConst plus two: the block id and label checksum that follow each block's data.
    ''' </summary>
-   Public Const RawBlockSizeConst As Integer = MaxDataBlockConst \ 2
+   Public Const RawBlockSizeConst As Integer = 64
 End Module

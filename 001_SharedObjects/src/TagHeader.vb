@@ -935,29 +935,29 @@ Public Class TagHeader
         strDate += Str(GetByteFromByteArray(index + 4))
         strDate += Str(GetByteFromByteArray(index + 5))
         Dim strDateArray() As String = strDate.Split(" ")
-        Dim od As System.Collections.IEnumerator = strDateArray.GetEnumerator
-        od.MoveNext()
-        od.MoveNext()
-        Dim iYear As Integer = CInt(Val(od.Current))
+        Dim dateParts As System.Collections.IEnumerator = strDateArray.GetEnumerator
+        dateParts.MoveNext()
+        dateParts.MoveNext()
+        Dim iYear As Integer = CInt(Val(dateParts.Current))
         ' The stored year is an offset added to 2000.
         iYear += 2000
         ' We read month next because it lets the convert
         ' from day of the year to (month, day of month)
         ' be more efficient
-        od.MoveNext()
-        Dim iMonth As Integer = CInt(Val(od.Current))
+        dateParts.MoveNext()
+        Dim iMonth As Integer = CInt(Val(dateParts.Current))
         ' Read day of month
-        od.MoveNext()
-        Dim iDay As Integer = CInt(Val(od.Current))
+        dateParts.MoveNext()
+        Dim iDay As Integer = CInt(Val(dateParts.Current))
         ' Read Hour
-        od.MoveNext()
-        Dim iHour As Integer = CInt(Val(od.Current))
+        dateParts.MoveNext()
+        Dim iHour As Integer = CInt(Val(dateParts.Current))
         ' Read Minute
-        od.MoveNext()
-        Dim iMinute As Integer = CInt(Val(od.Current))
+        dateParts.MoveNext()
+        Dim iMinute As Integer = CInt(Val(dateParts.Current))
         ' Read Second
-        od.MoveNext()
-        Dim iSecond As Integer = CInt(Val(od.Current))
+        dateParts.MoveNext()
+        Dim iSecond As Integer = CInt(Val(dateParts.Current))
         Try
             Return New System.DateTime(iYear, iMonth, iDay, iHour, iMinute, iSecond, System.DateTimeKind.Utc)
         Catch ex As ArgumentOutOfRangeException

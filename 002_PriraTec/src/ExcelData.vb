@@ -628,7 +628,7 @@ Public Class ExcelData
         AryData(15, 1) = HoursMinutes(Label.mHeader.GetWaitB4AlertMinutes)
         If alert1.IsDefined Then
             AryData(17, 1) = IIf(alert1.IsUnder(), _
-                                 "Under", "Over") & " " & FormatTemper0(alert1.Limit, CChar(tempScale)) & " " & HoursMinutes(alert1.DelayBeforeAlert) & " " & _
+                                 "Under", "Over") & " " & FormatTemper0(alert1.Limit, tempScale) & " " & HoursMinutes(alert1.DelayBeforeAlert) & " " & _
                              IIf(alert1.IsCumulative, My.Resources.Cumulative, My.Resources.Consecutive)
             shtSummary.Range(String.Format("A{0}:B{0}", kAlertCell)).Font.ColorIndex = IIf(alert1.IsUnder(), 41, 3)
         Else
@@ -637,7 +637,7 @@ Public Class ExcelData
         If alert2.IsDefined Then
             AryData(16, 1) = IIf(alert2.IsUnder(), _
                                  "Under", "Over") _
-                             & " " & FormatTemper0(alert2.Limit, CChar(tempScale)) & " " & HoursMinutes(alert2.DelayBeforeAlert) & " " & _
+                             & " " & FormatTemper0(alert2.Limit, tempScale) & " " & HoursMinutes(alert2.DelayBeforeAlert) & " " & _
                              IIf(alert2.IsCumulative, My.Resources.Cumulative, My.Resources.Consecutive)
             shtSummary.Range(String.Format("A{0}:B{0}", kAlertCell - 1)).Font.ColorIndex = IIf(alert2.IsUnder(), 41, 3)
         Else
@@ -785,11 +785,11 @@ Public Class ExcelData
     ''' separator is a period.
     ''' </summary>
     Public Function FormatTemperString(ByVal Temper As Single, ByVal TemperScale As Char) As String
-        Dim degreeSymbol As Char = CChar(Chr(176))
+        Dim degreeSymbol As Char = Chr(176)
         Return (Temper.ToString("0.0") & " " & degreeSymbol & TemperScale)
     End Function
     Public Function FormatTemperString0(ByVal Temper As Single, ByVal TemperScale As Char) As String
-        Dim degreeSymbol As Char = CChar(Chr(176))
+        Dim degreeSymbol As Char = Chr(176)
         Return (Temper.ToString("0") & " " & degreeSymbol & TemperScale)
     End Function
     ''' <summary>
@@ -807,9 +807,9 @@ Public Class ExcelData
     Public Function DaysHoursMinutes(ByVal minutes As Long) As String
         Dim Days, Hours, Mins As Long
         Dim Result(5) As String
-        Days = CLng(minutes \ 1440)
-        Hours = CLng((minutes Mod 1440) \ 60)
-        Mins = CLng(minutes Mod 60)
+        Days = minutes \ 1440
+        Hours = (minutes Mod 1440) \ 60
+        Mins = minutes Mod 60
         Result(0) = Days.ToString
         Result(1) = " Days "
         Result(2) = Hours.ToString

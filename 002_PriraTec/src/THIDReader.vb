@@ -380,12 +380,12 @@ Friend Class THIDReader
                 ' Only elements 3 to 8 of the ten serial-number values are used, each taken as one
                 ' character code. For example, values 65, 66, 67, 49, 50, 51 give "ABC123".
                 ' Elements 0 to 2 and 9 are ignored.
-                serialNumber = CStr(ChrW(Me.SerialNumber_Array(3))) & _
-                                CStr(ChrW(Me.SerialNumber_Array(4))) & _
-                                CStr(ChrW(Me.SerialNumber_Array(5))) & _
-                                CStr(ChrW(Me.SerialNumber_Array(6))) & _
-                                CStr(ChrW(Me.SerialNumber_Array(7))) & _
-                                CStr(ChrW(Me.SerialNumber_Array(8)))
+                serialNumber = ChrW(Me.SerialNumber_Array(3)) & _
+                                ChrW(Me.SerialNumber_Array(4)) & _
+                                ChrW(Me.SerialNumber_Array(5)) & _
+                                ChrW(Me.SerialNumber_Array(6)) & _
+                                ChrW(Me.SerialNumber_Array(7)) & _
+                                ChrW(Me.SerialNumber_Array(8))
 
                 numBytes = Me.NumBytes.UnScaledValue
                 numBlocks = Me.NumBlocks.UnScaledValue
